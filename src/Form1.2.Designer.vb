@@ -1,0 +1,57 @@
+Partial Class Form1
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Chart1 As System.Windows.Forms.DataVisualization.Charting.Chart
+    Friend WithEvents TBtPL As System.Windows.Forms.TextBox
+    Friend WithEvents TBPL As System.Windows.Forms.TextBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents LabelR As System.Windows.Forms.Label
+    Friend WithEvents TBR As System.Windows.Forms.TextBox
+    Friend WithEvents TBtR As System.Windows.Forms.TextBox
+    Friend WithEvents LabelP As System.Windows.Forms.Label
+    Friend WithEvents TBP As System.Windows.Forms.TextBox
+    Friend WithEvents TBtP As System.Windows.Forms.TextBox
+    Friend WithEvents SBLevel As System.Windows.Forms.VScrollBar
+    Friend WithEvents TBxy As System.Windows.Forms.TextBox
+    Friend WithEvents TBChroma As System.Windows.Forms.TextBox
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents TBCCT As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox2 As System.Windows.Forms.TextBox
+    Friend WithEvents MenuStrip1 As System.Windows.Forms.MenuStrip
+    Friend WithEvents SpectralTargetToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ChannelReport As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CBAutoScale As System.Windows.Forms.CheckBox
+    Friend WithEvents PBCIE As System.Windows.Forms.PictureBox
+    Friend WithEvents SP As System.IO.Ports.SerialPort
+    Friend WithEvents TBI As System.Windows.Forms.TextBox
+    Friend WithEvents NUDStartWL As System.Windows.Forms.NumericUpDown
+    Friend WithEvents NUDEndWL As System.Windows.Forms.NumericUpDown
+    Friend WithEvents TextBox1 As System.Windows.Forms.TextBox
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents CBAllChan As System.Windows.Forms.CheckBox
+    Friend WithEvents SFD1 As System.Windows.Forms.SaveFileDialog
+    Friend WithEvents RBAbs As System.Windows.Forms.RadioButton
+    Friend WithEvents RBRel As System.Windows.Forms.RadioButton
+    Friend WithEvents SettingsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
+    Friend WithEvents TSPEnabled As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents CMBPreset As System.Windows.Forms.ComboBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents BStore As System.Windows.Forms.Button
+    Friend WithEvents BFit As System.Windows.Forms.Button
+    Friend WithEvents GBTargetSpectrum As System.Windows.Forms.GroupBox
+    Friend WithEvents BFitMax As System.Windows.Forms.Button
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents TBTargCCT As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox4 As System.Windows.Forms.TextBox
+    Friend WithEvents TBTargxy As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox7 As System.Windows.Forms.TextBox
+    Friend WithEvents LTargP As System.Windows.Forms.Label
+    Friend WithEvents TBTargP As System.Windows.Forms.TextBox
+    Friend WithEvents TBTargtP As System.Windows.Forms.TextBox
+    Friend WithEvents TBTargtR As System.Windows.Forms.TextBox
+    Friend WithEvents LTargR As System.Windows.Forms.Label
+End Class
