@@ -333,7 +333,7 @@ Partial Public Class Form1
             Case "PTYCentroid"
                 UN = NumUN
                 Do While UN >= 1
-                    If Not PreMakeItSo("PTY 1", True, UN, 1500) Then Exit Sub
+                    If Not PreMakeItSo("PTY 0", True, UN, 1500) Then Exit Sub
                     UN -= 1
                 Loop
 
@@ -345,7 +345,7 @@ Partial Public Class Form1
             Case "PTYCenter"
                 UN = NumUN
                 Do While UN >= 1
-                    If Not PreMakeItSo("PTY 1", True, UN, 1500) Then Exit Sub
+                    If Not PreMakeItSo("PTY 2", True, UN, 1500) Then Exit Sub
                     UN -= 1
                 Loop
 

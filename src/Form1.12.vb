@@ -263,7 +263,7 @@ Partial Public Class Form1
         Return False
     End Function
 
-    Private Sub Me_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs)
+    Private Sub Me_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         If e.KeyCode = Keys.Escape Then
             ESCflag = True
         End If
@@ -647,6 +647,104 @@ Go_Again:
             SCP(i) = 0
         Next
         SetSCP()
+    End Sub
+
+    Private Sub ATFMenu_Click(sender As Object, e As System.EventArgs) Handles ATFMenu.Click, ATFMenuItem1.Click, ATFMenuItem2.Click, ATFMenuItem3.Click, ATFMenuItem4.Click
+        ' A filter toggles itself and switches filtering on; the ATF entry switches filtering off,
+        ' or back on with the filters that are checked.
+        If sender Is ATFMenu Then
+            ATFMenu.Checked = Not ATFMenu.Checked
+        Else
+            sender.Checked = Not sender.Checked
+            ATFMenu.Checked = True
+        End If
+        Dim List As String = ""
+        If ATFMenu.Checked Then
+            If ATFMenuItem1.Checked Then List &= ",1"
+            If ATFMenuItem2.Checked Then List &= ",2"
+            If ATFMenuItem3.Checked Then List &= ",3"
+            If ATFMenuItem4.Checked Then List &= ",4"
+        End If
+        If List = "" Then List = "NONE" Else List = Mid(List, 2)
+        If Not PreMakeItSo("ATF " & List, False, 1, 500) Then Exit Sub
+        SetATF(False)
+        SetPhotoUnitsText()
+        SetUpTriStim()
+        UpdatePlot(False, False, False)
+        UpdateInfo(False)
+    End Sub
+
+    Private Sub TMSCurScanOnly_Click(sender As Object, e As System.EventArgs) Handles TMSCurScanOnly.Click
+        TMSCurScanOnly.Checked = Not TMSCurScanOnly.Checked
+    End Sub
+
+    Private Sub ShowCrap_Click(sender As Object, e As System.EventArgs) Handles ShowCrap.Click
+        ShowCrap.Checked = Not ShowCrap.Checked
+        GBCrap.Visible = ShowCrap.Checked
+    End Sub
+
+    Private Sub TSMIZoomOut_Click(sender As Object, e As System.EventArgs) Handles TSMIZoomOut.Click
+        Chart1.ChartAreas(0).AxisX.ScaleView.ZoomReset(9999)
+        Chart1.ChartAreas(0).AxisY.ScaleView.ZoomReset(9999)
+        Chart1.Update()
+    End Sub
+
+    Private Sub Chart1_MouseClick(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Chart1.MouseClick
+        ' The chart tools act on the wavelength that was right clicked.
+        If e.Button <> Windows.Forms.MouseButtons.Right Then Exit Sub
+        Try
+            nm = Chart1.ChartAreas(0).AxisX.PixelPositionToValue(e.X)
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    Private Sub TBCluster_KeyPress(sender As Object, e As System.Windows.Forms.KeyPressEventArgs) Handles TBCluster.KeyPress
+        If e.KeyChar <> vbCr Then Exit Sub
+        ' 0 shows all channels; cluster n holds the channels with CCL(ch, 2) = -n - 1.
+        Dim Cluster As Double = Val2(TBCluster.Text)
+        Dim Known As Boolean = TBCluster.Text.Trim <> "" AndAlso Char.IsDigit(TBCluster.Text.Trim, 0) AndAlso Cluster = Int(Cluster) AndAlso Cluster = 0
+        For ch As Integer = 0 To NUM_CHAN - 1
+            If CCL(ch, 0) <> 0 And Cluster > 0 And Cluster = Int(Cluster) And -CCL(ch, 2) - 1 = Cluster Then Known = True
+        Next
+        If Not Known Then
+            TBCluster.Text = "????"
+            TBCluster.SelectAll()
+            Exit Sub
+        End If
+        If Cluster = 0 Then TBCluster.Text = "0 (All)" Else TBCluster.Text = CStr(Cluster)
+        SettingsToolStripMenuItem.HideDropDown()
+        SetUpScrollBars()
+        SetUpTriStim()
+        SetScrollbars()
+        UpdatePlot(False, False, False)
+        UpdateInfo(False)
+    End Sub
+
+    Private Sub CreateCALDateCRCToolStripMenuItem_Click(sender As Object, e As System.EventArgs) Handles CreateCALDateCRCToolStripMenuItem.Click
+        ' CRC32 over every live channel's spectral data, each value as Save sends it.
+        Dim CRC As UInteger = &HFFFFFFFFUI
+        For chan As Integer = 0 To NUM_CHAN - 1
+            If CCL(chan, 0) = 0 Then Continue For
+            For level As Integer = 0 To 12
+                For wl As Integer = MinWL To MaxWL
+                    For Each B As Byte In System.Text.Encoding.ASCII.GetBytes(Convert.ToSingle(sdata(chan, level, wl)).ToString(Globalization.CultureInfo.InvariantCulture) & vbCr)
+                        CRC = CRC Xor B
+                        For bit As Integer = 1 To 8
+                            If (CRC And 1UI) <> 0 Then CRC = (CRC >> 1) Xor &HEDB88320UI Else CRC >>= 1
+                        Next
+                    Next
+                Next
+            Next
+        Next
+        Dim CalDate As String = Now.ToString("yyyy-MM-dd", Globalization.CultureInfo.InvariantCulture)
+        Dim CRCText As String = (Not CRC).ToString("X8")
+        Send("*=42")
+        Receive(False, "Ok")
+        If Not PreMakeItSo("CAL " & CalDate, False, 1, 500) Then Exit Sub
+        If Not PreMakeItSo("SDC " & CRCText, True, 1, 500) Then Exit Sub
+        CAL = CalDate
+        SDC = CRCText
+        TBI.Text = "CAL date " & CAL & ", spectral data CRC32 " & SDC
     End Sub
 
 End Class

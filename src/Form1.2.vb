@@ -56,7 +56,7 @@ Partial Public Class Form1
         Return 0
     End Function
 
-    Private Sub Form1_Load(sender As Object, e As EventArgs)
+    Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
         ' A scroll bar's Value can only reach Maximum - LargeChange + 1 through user interaction.
         SBLevelMaximum = SBLevel.Maximum + 1 - SBLevel.LargeChange

@@ -400,8 +400,8 @@ MakeSCHValid:
     End Sub
     Public Sub UpdatePlot(Optional NoClear As Boolean = False, Optional KeepTSP As Boolean = False, Optional ForceTSPPlot As Boolean = False)
         If Not NoClear Then
-            For Each S In Chart1.Series
-                S.Points.Clear()
+            For Each ser In Chart1.Series
+                ser.Points.Clear()
             Next
         End If
         Chart1.ChartAreas(0).AxisY.IsLogarithmic = CBLog.Checked

@@ -6,6 +6,9 @@ Partial Public Class Form1
 
     Const PHY_CHAN As Integer = 64
     Const ITS_A_WHITE_LED As Integer = 2000
+    Const WLL As Integer = 360                  'First wavelength of the tristimulus tables
+    Const WLH As Integer = 830                  'Last wavelength of the tristimulus tables
+    Const Flum As Double = 6.83                 '683 lm/W divided by 100
 
     ' Variables used in CCT calculation
 

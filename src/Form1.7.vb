@@ -144,7 +144,7 @@ endp:
         UpdatePlot(False, False, False)
     End Sub
 
-    Private Sub Form1_Resize(sender As Object, e As System.EventArgs)
+    Private Sub Form1_Resize(sender As Object, e As System.EventArgs) Handles MyBase.Resize
         ' SaveStuff runs before any control is moved.
         If FormLeft = -1 Or Dont Then Exit Sub
         SaveStuff()
@@ -178,7 +178,7 @@ endp:
         SBLevel.Height = Chart1.Height
     End Sub
 
-    Private Sub Form1_Move(sender As Object, e As System.EventArgs)
+    Private Sub Form1_Move(sender As Object, e As System.EventArgs) Handles MyBase.Move
         If Dont Then Exit Sub
     End Sub
 

@@ -34,6 +34,10 @@ Partial Public Class Form1
     ''' Win32 POINT it is filled as. The values are screen pixels, not client coordinates of this
     ''' form.
     ''' </summary>
+    Public Structure POINTAPI
+        Public X As Integer
+        Public Y As Integer
+    End Structure
     Public Declare Function GetCursorPos Lib "user32" (ByRef lpPoint As POINTAPI) As Integer
     Dim pntapi As POINTAPI
     Public Declare Function SetCursorPos Lib "user32" (ByVal X As Integer, ByVal Y As Integer) As Integer
@@ -226,5 +230,65 @@ Partial Public Class Form1
 
     Public ESCflag As Boolean
     Dim LastTicks As Long
+
+    Public Sub New()
+        Dont = True                                 'Until Form1_Load has run
+        ReDim sdata(PHY_CHAN - 1, NUM_LEVEL - 1, 2000)
+        ReDim CHXYZ(PHY_CHAN - 1, NUM_LEVEL - 1, 2)
+        ReDim CCL(PHY_CHAN - 1, 2)
+        ReDim SCP(PHY_CHAN - 1), SCPSnapshot(PHY_CHAN - 1), SimSCP(PHY_CHAN - 1), LSQ_pwr(PHY_CHAN - 1), LIN(PHY_CHAN - 1), FWHM(PHY_CHAN - 1)
+        ReDim SBCH(PHY_CHAN - 1), SBCHOrder(PHY_CHAN - 1), ChModified(PHY_CHAN - 1)
+        ReDim Spectrum(2000), BaseTSP(2000), TSP(2000), Illuminant(2000), ATFCoef(2000)
+        ReDim XYZ(2), xy(1), TargXYZ(2)
+        FormLeft = -1                               'First run places the window itself
+
+        TriStim2Degree = ReadDataTable("cmf2.csv", 1)
+        TriStim10Degree = ReadDataTable("cmf10.csv", 1)
+        CIEIllum = ReadDataTable("illuminants.csv", 0)
+        CIEIllumNames = {"nm", "A", "B", "C", "D50", "D55", "D65", "D75", "none/Illuminant E"}
+        ColorChecker = ReadDataTable("colorchecker.csv", 0, ColorCheckerNames)
+
+        'Robertson's isotemperature lines: reciprocal temperature and u, v, slope
+        Dim Robertson(,) As Double = ReadDataTable("robertson.csv", 0)
+        ReDim rt(Robertson.GetUpperBound(0)), uvt(Robertson.GetUpperBound(0), 2)
+        For i As Integer = 0 To Robertson.GetUpperBound(0)
+            rt(i) = Robertson(i, 0) / 1000000.0
+            uvt(i, 0) = Robertson(i, 1) : uvt(i, 1) = Robertson(i, 2) : uvt(i, 2) = Robertson(i, 3)
+        Next
+
+        'Radiance to irradiance factors of an on axis disc, E/L = pi r^2 / (r^2 + d^2), 50 to 500 mm and 1 to 10 mm iris radius
+        ReDim RadToIrradDist(9), RadToIrradIris(9), RadToIrradTable(9), RadToIrradTable2(9, 9)
+        For i As Integer = 0 To 9
+            RadToIrradDist(i) = (i + 1) * 50000
+            RadToIrradIris(i) = (i + 1) * 1000
+        Next
+        For i As Integer = 0 To 9
+            For j As Integer = 0 To 9
+                RadToIrradTable2(i, j) = Math.PI * RadToIrradIris(i) ^ 2 / (RadToIrradIris(i) ^ 2 + CDbl(RadToIrradDist(j)) ^ 2)
+            Next
+            RadToIrradTable(i) = RadToIrradTable2(9, i)    'Iris fully open
+        Next
+
+        InitializeComponent()
+    End Sub
+
+    ''' <summary>
+    ''' Reads an embedded CSV data table, header line first, from column FirstCol on.
+    ''' </summary>
+    Function ReadDataTable(ByVal Name As String, ByVal FirstCol As Integer, Optional ByRef Names() As String = Nothing) As Double(,)
+        Dim Lines() As String
+        Using R As New System.IO.StreamReader(System.Reflection.Assembly.GetExecutingAssembly.GetManifestResourceStream("GalroVio." & Name))
+            Lines = R.ReadToEnd.Trim.Split(New Char() {vbLf}, StringSplitOptions.RemoveEmptyEntries)
+        End Using
+        Names = Lines(0).Trim.Split(","c)
+        Dim Table(Lines.Length - 2, Names.Length - 1 - FirstCol) As Double
+        For i As Integer = 1 To Lines.Length - 1
+            Dim Fields() As String = Lines(i).Trim.Split(","c)
+            For j As Integer = FirstCol To Fields.Length - 1
+                Table(i - 1, j - FirstCol) = Double.Parse(Fields(j), Globalization.CultureInfo.InvariantCulture)
+            Next
+        Next
+        Return Table
+    End Function
 
 End Class

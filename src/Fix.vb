@@ -1,0 +1,3 @@
+Public Class Fix
+
+End Class

@@ -1,0 +1,3 @@
+Public Class LogForm
+
+End Class

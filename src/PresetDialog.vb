@@ -1,0 +1,3 @@
+Public Class PresetDialog
+
+End Class
