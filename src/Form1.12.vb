@@ -702,9 +702,9 @@ Go_Again:
         If e.KeyChar <> vbCr Then Exit Sub
         ' 0 shows all channels; cluster n holds the channels with CCL(ch, 2) = -n - 1.
         Dim Cluster As Double = Val2(TBCluster.Text)
-        Dim Known As Boolean = TBCluster.Text.Trim <> "" AndAlso Char.IsDigit(TBCluster.Text.Trim, 0) AndAlso Cluster = Int(Cluster) AndAlso Cluster = 0
+        Dim Known As Boolean = TBCluster.Text.Trim.StartsWith("0") And Cluster = 0
         For ch As Integer = 0 To NUM_CHAN - 1
-            If CCL(ch, 0) <> 0 And Cluster > 0 And Cluster = Int(Cluster) And -CCL(ch, 2) - 1 = Cluster Then Known = True
+            If CCL(ch, 0) <> 0 And Cluster > 0 And -CCL(ch, 2) - 1 = Cluster Then Known = True
         Next
         If Not Known Then
             TBCluster.Text = "????"
