@@ -5,7 +5,7 @@
 # Mono with the shim preloaded, in the current folder, and stops socat when the program exits.
 # Usage: stubs/rs7.sh [--port-only] [--units 2] [--port /dev/ttyUSB7] [--no-app-build]
 #   --port-only     only set up the port and leave socat running, for tests and CI; prints socat's
-#                   pid (also in /tmp/rs7-socat.pid), stop it with: kill "$(cat /tmp/rs7-socat.pid)"
+#                   pid (also in /tmp/rs7-socat-<port name>.pid)
 #   --units 2       a second unit in the chain
 #   --port PATH     the port to create (default /dev/ttyUSB7; /dev needs root)
 #   --no-app-build  start the program as last built (src/bin/Debug/net48/*.exe)
@@ -24,7 +24,7 @@ while [ $# -gt 0 ]; do
     esac
     shift
 done
-pidfile=/tmp/rs7-socat.pid
+pidfile=/tmp/rs7-socat-$(basename "$port").pid
 
 dotnet build "$here/RS7/RS7.vbproj" -nologo -v q
 gcc -shared -fPIC -o "$here/ptyshim/libptyshim.so" "$here/ptyshim/shim.c" -ldl

@@ -6,15 +6,55 @@ Imports System.Reflection
 
 Public Module Harness
 
-    Public Function Open(Optional Folder As String = Nothing, Optional Settings As String = Nothing) As GalroVio.Form1
-        If Folder Is Nothing Then Folder = Path.Combine(Path.GetTempPath(), "galrovio-" & Guid.NewGuid.ToString("N"))
+    ''' <summary>The RS-7 stand-in's serial port (tests/run.sh starts it).</summary>
+    Public Port As String = If(Environment.GetEnvironmentVariable("RS7_PORT"), "/dev/ttyUSB7")
+
+    Public Function NewFolder() As String
+        Dim Folder = Path.Combine(Path.GetTempPath(), "galrovio-" & Guid.NewGuid.ToString("N"))
         Directory.CreateDirectory(Folder)
-        Environment.CurrentDirectory = Folder
-        If Settings IsNot Nothing Then File.WriteAllText("SLED_Settings.txt", Settings)
+        Return Folder
+    End Function
+
+    ''' <summary>SLED_Settings.txt in the order SaveStuff writes it.</summary>
+    Public Function Settings(Optional COMPort As String = "NONE", Optional SimFile As String = "", Optional Left As Integer = -1) As String
+        Return String.Join(vbCrLf, {COMPort, "1000", "800", "10", CStr(Left), "True", "True", "False", "False", "True", "300mm", "0%", SimFile, "True"}) & vbCrLf
+    End Function
+
+    Public Function Open(Optional Folder As String = Nothing, Optional SettingsText As String = Nothing) As GalroVio.Form1
+        Environment.CurrentDirectory = If(Folder, NewFolder())
+        If SettingsText IsNot Nothing Then File.WriteAllText("SLED_Settings.txt", SettingsText)
         Dim F As New GalroVio.Form1
         F.Show()
         Pump(300)
         Return F
+    End Function
+
+    ''' <summary>Opens the program and chooses the stand-in's port in the COM list.</summary>
+    Public Function Connect(Optional Folder As String = Nothing) As GalroVio.Form1
+        Dim F = Open(Folder)
+        F.CMBCOMPort.SelectedItem = Port
+        Pump(100)
+        Assert.Equal("CONNECTED", F.TBI.Text)
+        Return F
+    End Function
+
+    Private CachedBin As String
+
+    ''' <summary>Opens the program Offline with a calibration file that a connection wrote.</summary>
+    Public Function Offline() As GalroVio.Form1
+        If CachedBin Is Nothing Then
+            Dim F = Connect()
+            F.Close()
+            CachedBin = Directory.GetFiles(Environment.CurrentDirectory, "SpectralCal_*.bin")(0)
+        End If
+        Dim Folder = NewFolder()
+        Dim Bin = Path.Combine(Folder, Path.GetFileName(CachedBin))
+        File.Copy(CachedBin, Bin)
+        Dim O = Open(Folder, Settings(SimFile:=Bin))
+        O.CMBCOMPort.SelectedItem = "Offline"
+        Pump(100)
+        Assert.StartsWith("OPERATING OFFLINE", O.TBI.Text)
+        Return O
     End Function
 
     Public Sub Pump(ms As Integer)
@@ -30,14 +70,20 @@ Public Module Harness
         C.GetType().GetMethod(OnMethod, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(C, {Args})
     End Sub
 
-    Public Sub Type(TB As Control, Text As String)
+    ''' <summary>Types text into a box and presses Enter.</summary>
+    Public Sub Type(TB As Object, Text As String)
         TB.Text = Text
         Raise(TB, "OnKeyPress", New KeyPressEventArgs(ChrW(13)))
         Pump(50)
     End Sub
 
+    ''' <summary>Reads a private field of the form, for checks only.</summary>
     Public Function Field(F As Object, Name As String) As Object
         Return F.GetType().GetField(Name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(F)
+    End Function
+
+    Public Function Sliders(F As GalroVio.Form1) As List(Of AlroTo.AlroTo)
+        Return F.Controls.OfType(Of AlroTo.AlroTo).ToList
     End Function
 
 End Module
