@@ -57,6 +57,23 @@ Public Module Harness
         Return O
     End Function
 
+    ''' <summary>
+    ''' Answers the next modal dialog the program opens: Fill runs on it, then its accept button is
+    ''' pressed (a file dialog takes the FileName its owner set beforehand).
+    ''' </summary>
+    Public Sub AnswerNextDialog(Optional Fill As Action(Of Form) = Nothing)
+        Dim Before = Application.OpenForms.Cast(Of Form).ToList
+        Dim T As New Timer With {.Interval = 100}
+        AddHandler T.Tick, Sub()
+                               Dim D = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(X) X.Modal AndAlso Not Before.Contains(X))
+                               If D Is Nothing Then Return
+                               T.Stop()
+                               If Fill IsNot Nothing Then Fill(D)
+                               If D.AcceptButton IsNot Nothing Then D.AcceptButton.PerformClick() Else D.DialogResult = DialogResult.OK
+                           End Sub
+        T.Start()
+    End Sub
+
     Public Sub Pump(ms As Integer)
         Dim Until As Date = Now.AddMilliseconds(ms)
         Do
