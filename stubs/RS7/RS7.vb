@@ -369,6 +369,7 @@ Public Class Unit
     Function ColourCorrect(lv0() As Double, tx() As Double) As Double()
         Dim lv = lv0.ToArray
         For pass = 1 To 8
+            If Reached(lv, tx) Then Return lv
             Dim act = Enumerable.Range(0, NCH).Where(Function(c) Leader(c) AndAlso lv(c) > 0).ToArray
             If act.Length = 0 Then Return Nothing
             Dim m = act.Select(Function(c) Tri(Spec(lv, c)).Select(Function(x) x / lv(c)).ToArray).ToArray
@@ -385,9 +386,13 @@ Public Class Unit
             Next
             Gang(lv)
         Next
+        If Reached(lv, tx) Then Return lv
+        Return Nothing
+    End Function
+
+    Function Reached(lv() As Double, tx() As Double) As Boolean
         Dim got = Tri(Spec(lv)), gxy = Xy(got), txy = Xy(tx)
-        If Math.Abs(gxy(0) - txy(0)) > 0.0005 Or Math.Abs(gxy(1) - txy(1)) > 0.0005 Or Math.Abs(got(1) / tx(1) - 1) > 0.005 Then Return Nothing
-        Return lv
+        Return Math.Abs(gxy(0) - txy(0)) <= 0.0005 And Math.Abs(gxy(1) - txy(1)) <= 0.0005 And Math.Abs(got(1) / tx(1) - 1) <= 0.005
     End Function
 
     Shared Function Solve3(a(,) As Double, b() As Double) As Double()
