@@ -10,13 +10,23 @@ Public Class ChannelTests
         Pump(50)
     End Sub
 
-    ''' <summary>All channels off, then one channel at full power through its slider.</summary>
-    Public Shared Function OneChannelOn(F As GalroVio.Form1) As Integer
+    ''' <summary>The slider of the LED channel nearest to a wavelength, as its tooltip names it.</summary>
+    Public Shared Function Nearest(F As GalroVio.Form1, nm As Integer) As AlroTo.AlroTo
+        Return Sliders(F).OrderBy(Function(X) Math.Abs(Val(F.ToolTip1.GetToolTip(X)) - nm)).First
+    End Function
+
+    ''' <summary>All channels off, then the channels nearest to the given wavelengths at full power.</summary>
+    Public Shared Function ChannelsOn(F As GalroVio.Form1, ParamArray nm() As Integer) As Integer
         F.RBAbs.Checked = True
         F.BAllOff.PerformClick()
-        Dim S = Sliders(F).First(Function(X) F.ToolTip1.GetToolTip(X).StartsWith("5"))
-        DragToTop(S)
-        Return CInt(S.Name.Substring(4)) - 1
+        For Each W In nm
+            DragToTop(Nearest(F, W))
+        Next
+        Return CInt(Nearest(F, nm(0)).Name.Substring(4)) - 1
+    End Function
+
+    Public Shared Function OneChannelOn(F As GalroVio.Form1) As Integer
+        Return ChannelsOn(F, 530)
     End Function
 
     Private Shared Function SCP(F As GalroVio.Form1) As Double()
