@@ -49,7 +49,6 @@ Public Class AlroTo
     Inherits Control
 
     Public Event Scroll As ScrollEventHandler
-    Public Event ValueChanged As EventHandler
 
     Private Enum HitPart
         None
@@ -63,8 +62,8 @@ Public Class AlroTo
     Private _orientation As AlroToOrientation = AlroToOrientation.Vertical
     Private _maximum As Integer = 100
     Private _value As Integer = 0
-    Private _smallChange As Integer = 1
-    Private _largeChange As Integer = 10
+    Private Const _smallChange As Integer = 1
+    Private Const _largeChange As Integer = 10
 
     Private upState As AlroToArrowButtonState = AlroToArrowButtonState.UpNormal
     Private downState As AlroToArrowButtonState = AlroToArrowButtonState.DownNormal
@@ -137,26 +136,6 @@ Public Class AlroTo
             value = Math.Max(0, Math.Min(_maximum, value))
             If value = _value Then Exit Property
             _value = value
-            Invalidate()
-            RaiseEvent ValueChanged(Me, EventArgs.Empty)
-        End Set
-    End Property
-
-    Public Property SmallChange As Integer
-        Get
-            Return _smallChange
-        End Get
-        Set(value As Integer)
-            _smallChange = Math.Max(1, value)
-        End Set
-    End Property
-
-    Public Property LargeChange As Integer
-        Get
-            Return _largeChange
-        End Get
-        Set(value As Integer)
-            _largeChange = Math.Max(1, value)
             Invalidate()
         End Set
     End Property
@@ -400,29 +379,6 @@ Public Class AlroTo
     Private Sub EndPress()
         RepeatTimer.Stop()
         If pressedPart <> HitPart.None Then pressedPart = HitPart.None : Invalidate()
-    End Sub
-
-    Protected Overrides Function IsInputKey(keyData As Keys) As Boolean
-        Select Case keyData
-            Case Keys.Up, Keys.Down, Keys.Left, Keys.Right, Keys.PageUp, Keys.PageDown, Keys.Home, Keys.End
-                Return True
-        End Select
-        Return MyBase.IsInputKey(keyData)
-    End Function
-
-    Protected Overrides Sub OnKeyDown(e As KeyEventArgs)
-        MyBase.OnKeyDown(e)
-        If Not Enabled Then Exit Sub
-        Select Case e.KeyCode
-            Case Keys.Up, Keys.Left : UserSet(_value - _smallChange, ScrollEventType.SmallDecrement)
-            Case Keys.Down, Keys.Right : UserSet(_value + _smallChange, ScrollEventType.SmallIncrement)
-            Case Keys.PageUp : UserSet(_value - _largeChange, ScrollEventType.LargeDecrement)
-            Case Keys.PageDown : UserSet(_value + _largeChange, ScrollEventType.LargeIncrement)
-            Case Keys.Home : UserSet(0, ScrollEventType.First)
-            Case Keys.End : UserSet(_maximum, ScrollEventType.Last)
-            Case Else : Exit Sub
-        End Select
-        e.Handled = True
     End Sub
 
     Protected Overrides Sub Dispose(disposing As Boolean)
