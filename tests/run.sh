@@ -1,6 +1,6 @@
 #!/bin/sh
 # Builds everything and runs all tests: a display (Xvfb :5 unless DISPLAY is set) and the RS-7
-# stand-in behind /dev/ttyUSB7 are started first when missing.
+# stand-in behind /dev/ttyUSB7 are started first.
 set -e
 cd "$(dirname "$0")/.."
 if [ -z "$DISPLAY" ]; then
@@ -8,5 +8,5 @@ if [ -z "$DISPLAY" ]; then
     export DISPLAY=:5
     sleep 1
 fi
-[ -e /dev/ttyUSB7 ] || sh stubs/rs7.sh --port-only
+sh stubs/rs7.sh --port-only
 MONO_IOMAP=all LD_PRELOAD="$PWD/stubs/ptyshim/libptyshim.so" dotnet test GalroVio.slnx
