@@ -65,7 +65,7 @@ Partial Public Class Form1
                             Dim NewCCLLine As String = LineInput(FF)
                             If InStr(NewCCLLine.ToUpper, "CCL") Then
 
-                                NewCCLLine = Mid(NewCCLLine, InStr(NewCCLLine.ToUpper, "CCL") + 1)
+                                NewCCLLine = Mid(NewCCLLine, InStr(NewCCLLine.ToUpper, "CCL") + 3)
 
                                 NewCCLLine.Trim()
                                 Dim del As Char = " "c
