@@ -166,7 +166,9 @@ Partial Public Class Form1
 
                     If CCL(ch, 0) <> 0 Then
                         ' Headerless and version 0 files hold 11 levels per channel; version 1
-                        ' holds NUM_LEVEL.
+                        ' holds NUM_LEVEL. Levels 11 and 12 are flagged absent until read.
+                        sdata(ch, 11, 0) = -1
+                        sdata(ch, 12, 0) = -1
                         Dim NUML As Integer = 11
                         If SDFV > 0 Then NUML = NUM_LEVEL
                         For l As Integer = 0 To NUML - 1
