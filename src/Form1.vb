@@ -266,6 +266,8 @@ Partial Public Class Form1
             For j As Integer = 0 To 9
                 RadToIrradTable2(i, j) = Math.PI * RadToIrradIris(i) ^ 2 / (RadToIrradIris(i) ^ 2 + CDbl(RadToIrradDist(j)) ^ 2)
             Next
+        Next
+        For i As Integer = 0 To 9
             RadToIrradTable(i) = RadToIrradTable2(9, i)    'Iris fully open
         Next
 
