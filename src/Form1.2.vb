@@ -10,7 +10,8 @@ Partial Public Class Form1
     ''' </summary>
     Public Function RadToIrrad() As Double
         'Interpolate the radiance to irradiance factor by working distance and iris position
-        Dim WorkDist As Integer = CInt(Val2(TBWorkDist.Text))
+        ' TBWorkDist holds millimetres; the distance table is in micrometres.
+        Dim WorkDist As Integer = CInt(Val2(TBWorkDist.Text) * 1000)
         Dim IrisPos As Double = Val2(TBIrisPos.Text)
         Dim I As Short, J As Short
         Dim Frac As Double, IrisFrac As Double
