@@ -437,7 +437,7 @@ Partial Public Class Form1
         Do
             For x = 0 To 10
                 If x = 0 Then SCP(chan) = 1 Else SCP(chan) = x * 10
-                If TMSCurScanOnly.Checked Then x = PwrToLevel(chan, SCP(chan))
+                If TMSCurScanOnly.Checked Then x = PwrToLevel(chan, Pwr)
                 Peak = -9999
                 For n = MinWL To MaxWL
                     If sdata(chan, x, n) > Peak Then Peak = sdata(chan, x, n) : Peaknm = n
