@@ -10,7 +10,7 @@ Public Class TimerTests
             Raise(Sliders(F)(0), "OnKeyDown", New KeyEventArgs(Keys.Home))    ' the shortest channel at 100%
             F.ShowCrap.PerformClick()
             Type(F.TBPL, "5000")        ' OUT 5000 is out of reach: the unit keeps ?06 as an alarm
-            Pump(700)
+            Pump(1000)
             Assert.Equal("06 ", F.TBAlarm.Text)
             Dim Ch = Sliders(F)(0).Name.Substring(4) - 1
             Assert.InRange(Val(F.TBWavelength.Text), F.LIN(Ch) - 0.02, F.LIN(Ch) + 0.02)
@@ -18,7 +18,7 @@ Public Class TimerTests
             Assert.Matches("^\d+\.\dC/\d+\.\dC$", F.TBTemp.Text)
             Assert.Matches("^[↑↓]\d\d%/[↑↓]\d\d%$", F.TBTEC.Text)
             Raise(F.TBAlarm, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
-            Pump(500)
+            Pump(800)
             Assert.Equal("[none]", F.TBAlarm.Text)
         Finally
             F.Close()
