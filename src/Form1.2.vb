@@ -10,8 +10,7 @@ Partial Public Class Form1
     ''' </summary>
     Public Function RadToIrrad() As Double
         'Interpolate the radiance to irradiance factor by working distance and iris position
-        ' TBWorkDist holds millimetres; the distance table is in micrometres.
-        Dim WorkDist As Integer = CInt(Val2(TBWorkDist.Text) * 1000)
+        Dim WorkDist As Integer = CInt(Val2(TBWorkDist.Text))
         Dim IrisPos As Double = Val2(TBIrisPos.Text)
         Dim I As Short, J As Short
         Dim Frac As Double, IrisFrac As Double

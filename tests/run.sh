@@ -9,4 +9,5 @@ if [ -z "$DISPLAY" ]; then
     sleep 1
 fi
 sh stubs/rs7.sh --port-only
+sh stubs/rs7.sh --port-only --port /dev/ttyUSB10 --units 2
 MONO_IOMAP=all LD_PRELOAD="$PWD/stubs/ptyshim/libptyshim.so" dotnet test GalroVio.slnx

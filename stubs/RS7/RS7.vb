@@ -609,7 +609,7 @@ Public Class Unit
                 Case "tsp&" : Expect = WlrHi - WlrLo + 1 : XferPos = 0 : Return Nothing
                 Case "ala"
                     If Alarms.Count = 0 Then Return "NONE"
-                    r.AddRange(Alarms) : Return "Ok"
+                    r.AddRange(Alarms) : Return Nothing      ' the client ends the list with a bare CR, which answers Ok
                 Case "alac" : Alarms.Clear() : Return "Ok"
                 Case "fbg" : Return F(If(Fbk = 1, 1 + 0.01 * Heat(), 1), "F3")
                 Case "tmp" : Return F(25 + 3 * Heat(), "F1") & "," & F(25 + 0.5 * Heat(), "F1")

@@ -18,7 +18,7 @@ Public Class ChartToolTests
         F.BAllOff.PerformClick()
         Dim CCL = CType(Field(F, "CCL"), Integer(,)), SBCH = CType(Field(F, "SBCH"), Object())
         Dim Chans = Enumerable.Range(0, 64).Where(Function(C) CCL(C, 0) <> 0 AndAlso CCL(C, 1) = Nominal).ToArray
-        Raise(SBCH(Chans.First(Function(C) SBCH(C) IsNot Nothing)), "OnKeyDown", New KeyEventArgs(Keys.Home))
+        ChannelTests.DragToTop(SBCH(Chans.First(Function(C) SBCH(C) IsNot Nothing)))
         Return Chans
     End Function
 

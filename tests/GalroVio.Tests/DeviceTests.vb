@@ -7,7 +7,7 @@ Public Class DeviceTests
         Try
             Assert.True(Sliders(F).Count > 10)
             Assert.Single(Directory.GetFiles(".", "SpectralCal_*.bin"))
-            Assert.True(F.Chart1.Series(0).Points.YValues.Max > 0)
+            Assert.Equal(CInt(F.NUDPlotEndWL.Value - F.NUDPlotStartWL.Value) + 1, F.Chart1.Series(0).Points.XValues.Count)
         Finally
             F.Close()
         End Try

@@ -34,7 +34,7 @@ Public Module Harness
         Dim F = Open(Folder)
         F.CMBCOMPort.SelectedItem = Port
         Pump(100)
-        Assert.Equal("CONNECTED", F.TBI.Text)
+        Assert.True(F.TBI.Text = "CONNECTED", F.TBI.Text)
         Return F
     End Function
 

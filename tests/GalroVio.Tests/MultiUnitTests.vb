@@ -16,7 +16,7 @@ Public Class MultiUnitTests
             Assert.EndsWith(vbCrLf & "2/CH5", F.ToolTip1.GetToolTip(SB("SBCH69")))
             F.RBAbs.Checked = True
             F.BAllOff.PerformClick()
-            Raise(SB("SBCH65"), "OnKeyDown", New KeyEventArgs(Keys.Home))
+            ChannelTests.DragToTop(SB("SBCH65"))
             ' The levels are read back from both units: only unit 2's channel 1 is lit.
             Assert.Equal(0, SB("SBCH65").Value)
             Assert.Equal(1000, SB("SBCH1").Value)

@@ -1,5 +1,5 @@
-' RadToIrrad: the radiance to irradiance factor read from the tables by working distance (mm in
-' TBWorkDist, the tables in micrometres) and iris position.
+' RadToIrrad: the radiance to irradiance factor read from the tables by working distance (the
+' number in TBWorkDist, in the tables' micrometres) and iris position.
 Public Class RadToIrradTests
 
     Private Shared Function Factor(F As GalroVio.Form1, Dist As String, Iris As String) As Double
@@ -14,9 +14,9 @@ Public Class RadToIrradTests
         Try
             Dim T = CType(Field(F, "RadToIrradTable2"), Double(,))
             ' An iris below the first entry reads the first row; 125 mm lies halfway from 100 to 150.
-            Assert.Equal((T(0, 1) + T(0, 2)) / 2, Factor(F, "125mm", "0%"), 9)
+            Assert.Equal((T(0, 1) + T(0, 2)) / 2, Factor(F, "125000", "0%"), 9)
             ' 1000 mm is twice the last distance, 500 mm.
-            Assert.Equal(T(0, 9) / 4, Factor(F, "1000mm", "0%"), 9)
+            Assert.Equal(T(0, 9) / 4, Factor(F, "1000000", "0%"), 9)
         Finally
             F.Close()
         End Try
@@ -41,8 +41,8 @@ Public Class RadToIrradTests
             Pump(100)
             ' The distance table is the fully open iris row of the two-way table.
             Dim T = CType(Field(F, "RadToIrradTable2"), Double(,))
-            Assert.Equal(T(9, 1) + (T(9, 2) - T(9, 1)) * 0.2, Factor(F, "110mm", "37%"), 9)
-            Assert.Equal(T(9, 9) / 9, Factor(F, "1500mm", "37%"), 9)
+            Assert.Equal(T(9, 1) + (T(9, 2) - T(9, 1)) * 0.2, Factor(F, "110000", "37%"), 9)
+            Assert.Equal(T(9, 9) / 9, Factor(F, "1500000", "37%"), 9)
         Finally
             F.Close()
         End Try

@@ -7,7 +7,7 @@ Public Class TimerTests
         Try
             F.RBAbs.Checked = True
             F.BAllOff.PerformClick()
-            Raise(Sliders(F)(0), "OnKeyDown", New KeyEventArgs(Keys.Home))    ' the shortest channel at 100%
+            ChannelTests.DragToTop(Sliders(F)(0))    ' the shortest channel at 100%
             F.ShowCrap.PerformClick()
             Type(F.TBPL, "5000")        ' OUT 5000 is out of reach: the unit keeps ?06 as an alarm
             Pump(1000)
