@@ -1229,6 +1229,7 @@ SDLoaded2:
             CMBIllum.SelectedIndex = -1
             CMBIllum.Text = "Select Illuminant"
             TBTargScalar.Text = "1"
+            LastTBTargScalar = TBTargScalar.Text
             For NORM As Integer = 0 To BaseTSP.GetUpperBound(0)
                 BaseTSP(NORM) = 1
             Next
