@@ -485,7 +485,15 @@ endp:
                 ' break the comma-separated list. Single keeps each value short.
                 MO &= Convert.ToSingle(TSP(i)).ToString(Globalization.CultureInfo.InvariantCulture) & ","
             Next
-            PreMakeItSo(MO & Convert.ToSingle(TSP(MaxWL)).ToString(Globalization.CultureInfo.InvariantCulture), True, 1)
+            ' The values are not echoed in TBI: the status line would hold the whole spectrum, and a
+            ' text box takes seconds to lay out a line of thousands of characters under Mono.
+            TBI.Text &= " TSP"
+            Try
+                Send(MO & Convert.ToSingle(TSP(MaxWL)).ToString(Globalization.CultureInfo.InvariantCulture))
+                BlinkTBI(Receive(False, "Ok"), False)
+            Catch ex As Exception
+                BlinkTBI(ex.Message, True)
+            End Try
         End If
         UpdateInfo(False)
     End Sub
