@@ -173,11 +173,9 @@ Partial Public Class Form1
                                 "Min Illuminance" & Delim & "Max Illuminance")
             End If
 
-            ' The shared Spectrum array is used as scratch here. Afterwards it holds the last
-            ' channel's spectrum at SLM, not the current output.
-            For jj = 0 To Spectrum.GetUpperBound(0)
-                Spectrum(jj) = 0
-            Next
+            ' Each channel's spectrum is built in a scratch array of its own, so the output
+            ' spectrum that the chart, the output export and the target copy use is left alone.
+            Dim ChSpec(Spectrum.GetUpperBound(0)) As Double
             For i = 0 To (NumSBCH - 1)
                 ip = SBCHOrder(i)
                 Print(F, "CH" & ip + 1)
@@ -189,22 +187,22 @@ Partial Public Class Form1
                 End If
                 Print(F, Delim & LIN(ip) & Delim & FWHM(ip) & Delim)
                 For lp = MinWL To MaxWL
-                    Spectrum(lp) = InterpSDP(ip, MinPwr, lp, False)
+                    ChSpec(lp) = InterpSDP(ip, MinPwr, lp, False)
                 Next
                 ' The minimum radiant total and luminance use the spectrum at MinPwr. Luminance is
                 ' the sum weighted by the second tristimulus column over WLL to WLH, times Flum.
-                Dim sp As Double = Spectrum.Sum(), biglums As Double = 0
+                Dim sp As Double = ChSpec.Sum(), biglums As Double = 0
                 For j = WLL To WLH
-                    biglums += Spectrum(j) * TriStim2Degree(j - WLL, 1)
+                    biglums += ChSpec(j) * TriStim2Degree(j - WLL, 1)
                 Next
                 biglums = biglums * Flum
                 ' This repeats the same totals at SLM for the maximum columns.
                 For lp = MinWL To MaxWL
-                    Spectrum(lp) = InterpSDP(ip, SLM, lp, False)
+                    ChSpec(lp) = InterpSDP(ip, SLM, lp, False)
                 Next
-                Dim spz As Double = Spectrum.Sum(), biglumsz As Double = 0
+                Dim spz As Double = ChSpec.Sum(), biglumsz As Double = 0
                 For j = WLL To WLH
-                    biglumsz += Spectrum(j) * TriStim2Degree(j - WLL, 1)
+                    biglumsz += ChSpec(j) * TriStim2Degree(j - WLL, 1)
                 Next
                 biglumsz = biglumsz * Flum
                 PrintLine(F, CSng(sp) & Delim & CSng(spz) & Delim & _
