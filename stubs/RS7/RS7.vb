@@ -124,7 +124,8 @@ Public Class Unit
     ReadOnly Usn, Ver As String, Spm, NUnits As Integer
     Dim CalDate As String = "2024-03-15", Sdc As String, Unlocked As Boolean
     ' Channel list (the ccl reply): Code 1 for an LED, 2 for a white, 0 for no channel; Nom is the
-    ' nominal peak in nm, or the CCT in K for a white (> 2000); Clu > 0 gangs channels driven together.
+    ' nominal peak in nm, or the CCT in K for a white (> 2000); Clu > 0 gangs channels driven together,
+    ' Clu = -n - 1 puts a channel in cluster n, which the client can show alone (Cluster Selection).
     Dim Code(NCH - 1), Nom(NCH - 1), Clu(NCH - 1) As Integer
     Dim Data(NCH - 1)(,) As Single                  ' (level, nm) calibrated spectral radiance
     Dim Scp(NCH - 1), Osp(NCH - 1) As Double         ' levels now; last non-zero levels (OUT scales them)
@@ -146,6 +147,7 @@ Public Class Unit
                 If Clu(ch - 1) = 0 Then Clu(ch - 1) = nextClu : nextClu += 1
                 Clu(ch) = Clu(ch - 1)
             End If
+            If Code(ch) = 1 AndAlso Nom(ch) >= 800 Then Clu(ch) = -2      ' the near-infrared channels are cluster 1
             Dim base = If(Code(ch) = 2, WhiteShape(Nom(ch)), LedShape(Nom(ch), If(ch > 0 AndAlso list(ch) = list(ch - 1), 0.9, 1.0)))
             Data(ch) = New Single(12, TOP) {}
             For l = 0 To 12
