@@ -171,4 +171,26 @@ Public Class SettingsTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ClusterKeepsOnlyItsSliders()
+        Dim F = Connect()
+        Try
+            Assert.True(F.TSCluster.Enabled)
+            Assert.Equal("0 (All)", F.TBCluster.Text)
+            Dim All = Sliders(F).Count
+            Type(F.TBCluster, "1")                  ' the near-infrared channels, CH33 to CH39
+            Assert.Equal("1", F.TBCluster.Text)
+            Dim IR = Enumerable.Range(33, 7).Select(Function(c) "SBCH" & c)
+            Assert.Equal(IR, Sliders(F).Select(Function(S) S.Name))
+            Type(F.TBCluster, "7")
+            Assert.Equal("????", F.TBCluster.Text)
+            Assert.Equal(IR, Sliders(F).Select(Function(S) S.Name))
+            Type(F.TBCluster, "0")
+            Assert.Equal("0 (All)", F.TBCluster.Text)
+            Assert.Equal(All, Sliders(F).Count)
+        Finally
+            F.Close()
+        End Try
+    End Sub
+
 End Class
