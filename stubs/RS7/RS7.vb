@@ -246,9 +246,9 @@ Public Class Unit
     End Function
 
     ' Output spectrum of a set of levels: every channel (clusters included), with the IRR/iris scale
-    ' and the active filters applied, as the client plots it.
-    Function Spec(lv() As Double, Optional only As Integer = -1) As Double()
-        Dim s(TOP) As Double, f(TOP) As Double, g = Irrc()
+    ' (unless scaled is False) and the active filters applied, as the client plots it.
+    Function Spec(lv() As Double, Optional only As Integer = -1, Optional scaled As Boolean = True) As Double()
+        Dim s(TOP) As Double, f(TOP) As Double, g = If(scaled, Irrc(), 1.0)
         For wl = MinWL To MaxWL
             f(wl) = g
             For Each a In Atf : f(wl) *= AtfCoef(a, wl) : Next
@@ -583,8 +583,10 @@ Public Class Unit
                 Case "lin"
                     For ch = 0 To NCH - 1
                         If Code(ch) = 0 Then Continue For
+                        ' The IRR/iris scale is flat and cannot move a peak; left out, a closed iris
+                        ' still leaves a spectrum to measure.
                         Dim lv(NCH - 1) As Double : lv(ch) = 70
-                        Dim sp = Spec(lv, ch)
+                        Dim sp = Spec(lv, ch, False)
                         If Nom(ch) > TOP Then r.Add((ch + 1) & "," & F(CctOf(Tri(sp)), "F0") & ",0") Else r.Add((ch + 1) & "," & F(PeakWL(sp), "F2") & "," & F(HalfMax(sp)(1) - HalfMax(sp)(0), "F2"))
                     Next
                     r.Add("") : Return Nothing
