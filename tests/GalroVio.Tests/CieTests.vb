@@ -74,6 +74,8 @@ Public Class CieTests
     Public Sub DeviceClickOnThe1976DiagramSendsTheChromaticity()
         Dim F = Connect()
         Try
+            F.RadiantSource.PerformClick()
+            Type(F.TBIrisPos, "100")
             F.LocalSpecOp.PerformClick()
             F.Chroma1976.PerformClick()
             F.BAllOff.PerformClick()

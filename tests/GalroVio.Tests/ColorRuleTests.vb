@@ -37,25 +37,19 @@ Public Class ColorRuleTests
             Assert.Equal(xy(1), uv(1), 9)
             Dim XYZ = {0.0, 100, 0}
             F.xy_to_XYZ(xy, XYZ)
-            Assert.Equal(D65, XYZ, New Comparer)
+            Near(D65, XYZ)
             F.XYZ_to_xy({0.0, 0, 0}, xy)                      ' no colour: xy left as it was
             Assert.Equal(0.3127, xy(0), 4)
             F.xy_to_XYZ({0.3, 0}, XYZ)                         ' y = 0: XYZ left as it was
-            Assert.Equal(D65, XYZ, New Comparer)
+            Near(D65, XYZ)
         Finally
             F.Close()
         End Try
     End Sub
 
-    Private Class Comparer
-        Implements IEqualityComparer(Of Double)
-        Public Overloads Function Equals(a As Double, b As Double) As Boolean Implements IEqualityComparer(Of Double).Equals
-            Return Math.Abs(a - b) < 0.000001
-        End Function
-        Public Overloads Function GetHashCode(a As Double) As Integer Implements IEqualityComparer(Of Double).GetHashCode
-            Return 0
-        End Function
-    End Class
+    Private Shared Sub Near(Expected() As Double, Actual() As Double)
+        For i = 0 To 2 : Assert.Equal(Expected(i), Actual(i), 6) : Next
+    End Sub
 
     <Fact>
     Public Sub NnlsSolvesAndKeepsCoefficientsNonNegative()

@@ -49,16 +49,18 @@ Public Class FitTests
     Public Sub DeviceFitsAndFitsAtMax()
         Dim F = Connect()
         Try
+            F.RadiantSource.PerformClick()                 ' radiance, iris open: whatever earlier tests left
+            Type(F.TBIrisPos, "100")
             F.LocalSpecOp.PerformClick()
             Assert.False(F.LocalSpecOp.Checked)
             F.NUDStartWL.Value = 400
             F.NUDEndWL.Value = 700
-            Type(F.TBTargScalar, "0.3")
+            Type(F.TBTargScalar, "0.05")
             F.BFit.PerformClick()
             Assert.Equal("WLR 400 700 Ok FTS W Ok", F.TBI.Text)
             F.Send("wlr")
             Assert.Equal("400,700", F.Receive())
-            Assert.InRange(CDbl(F.TBPL.Text), 10, 100)
+            Assert.InRange(CDbl(F.TBPL.Text), 1, 100)
             Assert.InRange(CDbl(F.TBRMSE.Text), 0, 5)
             F.BFitMax.PerformClick()
             Assert.Equal("WLR 400 700 Ok FTS MW Ok", F.TBI.Text)

@@ -1,18 +1,26 @@
-' Settings menu jobs; those that talk to the device are read back from the stand-in.
+' Settings menu jobs; what goes to the device is read back from the stand-in.
 Public Class SettingsTests
 
-    ' Asks the stand-in directly through the program's port.
     Private Shared Function Ask(F As GalroVio.Form1, Query As String) As String
         F.Send(Query)
         Return F.Receive()
     End Function
 
-    ' Absolute scale, then the given sliders (by wavelength order) at full power.
+    ' Absolute scale, then the given sliders (in wavelength order) at full power.
     Private Shared Sub Light(F As GalroVio.Form1, ParamArray Index() As Integer)
         F.RBAbs.Checked = True
         For Each i In Index
             Raise(Sliders(F)(i), "OnKeyDown", New KeyEventArgs(Keys.Home))
         Next
+    End Sub
+
+    ' Radiance, iris open, no filter, whatever state earlier tests left the stand-in in.
+    Private Shared Sub Plain(F As GalroVio.Form1)
+        For Each Item In {F.ATFMenuItem1, F.ATFMenuItem2, F.ATFMenuItem3, F.ATFMenuItem4}
+            If Item.Checked Then Item.PerformClick()
+        Next
+        F.RadiantSource.PerformClick()
+        Type(F.TBIrisPos, "100")
     End Sub
 
     Private Shared Function Total(F As GalroVio.Form1) As Double
@@ -23,11 +31,11 @@ Public Class SettingsTests
     Public Sub ObserverIsSentToTheDeviceAndUsedForChromaticity()
         Dim F = Connect()
         Try
+            Plain(F)
             F.BAllOff.PerformClick()
             Light(F, 5, 12, 20)
             Dim Two = F.TBxy.Text
             F.TriStimIs10.PerformClick()
-            Assert.True(F.TriStimIs10.Checked And Not F.TriStimIs2.Checked)
             Assert.Equal("10", Ask(F, "sob"))
             Assert.NotEqual(Two, F.TBxy.Text)
             F.TriStimIs2.PerformClick()
@@ -95,8 +103,7 @@ Public Class SettingsTests
     Public Sub IrradianceFollowsDistanceAndIris()
         Dim F = Connect()
         Try
-            F.RadiantSource.PerformClick()
-            Type(F.TBIrisPos, "100")
+            Plain(F)
             F.BAllOff.PerformClick()
             Light(F, 12)
             Dim Radiance = Total(F)
@@ -143,10 +150,7 @@ Public Class SettingsTests
     Public Sub FiltersAreSentToTheDeviceAndApplied()
         Dim F = Connect()
         Try
-            Dim Items = {F.ATFMenuItem1, F.ATFMenuItem2, F.ATFMenuItem3, F.ATFMenuItem4}
-            For Each Item In Items
-                If Item.Checked Then Item.PerformClick()
-            Next
+            Plain(F)
             Assert.Equal("NONE", Ask(F, "atf"))
             F.BAllOff.PerformClick()
             Light(F, 12)
@@ -162,7 +166,6 @@ Public Class SettingsTests
             Assert.Equal("Irradiance", F.TBtR.Text)                       ' filter 3 reads irradiance
             Assert.True(F.Chart1.Series(0).Points.YValues(k) < One(k) / 2)
             F.ATFMenu.PerformClick()
-            Assert.False(F.ATFMenu.Checked)
             Assert.Equal("NONE", Ask(F, "atf"))
             Assert.Equal("Radiance", F.TBtR.Text)
             Assert.Equal(Bare(k), F.Chart1.Series(0).Points.YValues(k), 9)

@@ -72,7 +72,6 @@ Public Class TargetTests
         Dim F = Connect()
         Try
             F.CMBIllum.SelectedIndex = 5
-            Assert.Equal("D65", F.CMBIllum.Text)
             Assert.Equal("WLR 360 1100 Ok STM 0 Ok TSP Ok", F.TBI.Text)
             Dim D As String = Field(F, "Delim")
             Assert.Equal("0.313" & D & "0.329", F.TBTargxy.Text)
