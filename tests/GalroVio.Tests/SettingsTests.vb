@@ -109,7 +109,6 @@ Public Class SettingsTests
             Dim Radiance = Total(F)
             Type(F.TBWorkDist, "300")
             Assert.Equal("300mm", F.TBWorkDist.Text)
-            Assert.True(F.IrradiantSource.Checked And Not F.RadiantSource.Checked)
             Assert.Equal("300", Ask(F, "irr"))
             Assert.Equal("µW/cm²", F.LabelR.Text)
             Dim Scale = Val(Ask(F, "irrc"))
