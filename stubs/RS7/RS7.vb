@@ -124,7 +124,8 @@ Public Class Unit
     ReadOnly Usn, Ver As String, Spm, NUnits As Integer
     Dim CalDate As String = "2024-03-15", Sdc As String, Unlocked As Boolean
     ' Channel list (the ccl reply): Code 1 for an LED, 2 for a white, 0 for no channel; Nom is the
-    ' nominal peak in nm, or the CCT in K for a white (> 2000); Clu > 0 gangs channels driven together.
+    ' nominal peak in nm, or the CCT in K for a white (> 2000); Clu > 0 gangs channels driven together,
+    ' Clu = -n - 1 puts a channel in cluster n, which the client can show alone (Cluster Selection).
     Dim Code(NCH - 1), Nom(NCH - 1), Clu(NCH - 1) As Integer
     Dim Data(NCH - 1)(,) As Single                  ' (level, nm) calibrated spectral radiance
     Dim Scp(NCH - 1), Osp(NCH - 1) As Double         ' levels now; last non-zero levels (OUT scales them)
@@ -146,6 +147,7 @@ Public Class Unit
                 If Clu(ch - 1) = 0 Then Clu(ch - 1) = nextClu : nextClu += 1
                 Clu(ch) = Clu(ch - 1)
             End If
+            If Code(ch) = 1 AndAlso Nom(ch) >= 800 Then Clu(ch) = -2      ' the near-infrared channels are cluster 1
             Dim base = If(Code(ch) = 2, WhiteShape(Nom(ch)), LedShape(Nom(ch), If(ch > 0 AndAlso list(ch) = list(ch - 1), 0.9, 1.0)))
             Data(ch) = New Single(12, TOP) {}
             For l = 0 To 12
@@ -244,9 +246,9 @@ Public Class Unit
     End Function
 
     ' Output spectrum of a set of levels: every channel (clusters included), with the IRR/iris scale
-    ' and the active filters applied, as the client plots it.
-    Function Spec(lv() As Double, Optional only As Integer = -1) As Double()
-        Dim s(TOP) As Double, f(TOP) As Double, g = Irrc()
+    ' (unless scaled is False) and the active filters applied, as the client plots it.
+    Function Spec(lv() As Double, Optional only As Integer = -1, Optional scaled As Boolean = True) As Double()
+        Dim s(TOP) As Double, f(TOP) As Double, g = If(scaled, Irrc(), 1.0)
         For wl = MinWL To MaxWL
             f(wl) = g
             For Each a In Atf : f(wl) *= AtfCoef(a, wl) : Next
@@ -586,8 +588,10 @@ Public Class Unit
                 Case "lin"
                     For ch = 0 To NCH - 1
                         If Code(ch) = 0 Then Continue For
+                        ' The IRR/iris scale is flat and cannot move a peak; left out, a closed iris
+                        ' still leaves a spectrum to measure.
                         Dim lv(NCH - 1) As Double : lv(ch) = 70
-                        Dim sp = Spec(lv, ch)
+                        Dim sp = Spec(lv, ch, False)
                         If Nom(ch) > TOP Then r.Add((ch + 1) & "," & F(CctOf(Tri(sp)), "F0") & ",0") Else r.Add((ch + 1) & "," & F(PeakWL(sp), "F2") & "," & F(HalfMax(sp)(1) - HalfMax(sp)(0), "F2"))
                     Next
                     r.Add("") : Return Nothing
