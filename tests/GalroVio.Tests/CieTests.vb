@@ -28,7 +28,7 @@ Public Class CieTests
     Private Shared Sub LightMix(F As GalroVio.Form1)
         F.RBAbs.Checked = True
         For Each i In {5, 12, 20}
-            Raise(Sliders(F)(i), "OnKeyDown", New KeyEventArgs(Keys.Home))
+            ChannelTests.DragToTop(Sliders(F)(i))
         Next
         F.SBLevel.Value = (F.SBLevel.Maximum + 1 - F.SBLevel.LargeChange) \ 2
     End Sub

@@ -28,7 +28,7 @@ Public Class ExportTests
         Dim F = Offline()
         Try
             F.RBAbs.Checked = True
-            Raise(Sliders(F)(12), "OnKeyDown", New KeyEventArgs(Keys.Home))
+            ChannelTests.DragToTop(Sliders(F)(12))
             Assert.True(F.Chart1.Series(0).Points.YValues.Max > 0.5)
             AssertMatchesSeries(F, Export(F, F.OutputSpectrumToolStripMenuItem, "out.csv"), 0)
         Finally
@@ -52,7 +52,7 @@ Public Class ExportTests
         Dim F = Offline()
         Try
             F.RBAbs.Checked = True
-            Raise(Sliders(F)(12), "OnKeyDown", New KeyEventArgs(Keys.Home))   ' CH14, 530 nm, at SLM
+            ChannelTests.DragToTop(Sliders(F)(12))   ' CH14, 530 nm, at SLM
             Dim Lines = Export(F, F.ChannelReportToolStripMenuItem, "report.csv")
             Assert.Equal("Channel Report for USN 70421", Lines(0))
             Assert.Equal("""Radiance units of µW/cm²/sr; Luminance units of cd/m² (nits)""", Lines(1))

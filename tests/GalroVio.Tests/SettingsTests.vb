@@ -10,7 +10,7 @@ Public Class SettingsTests
     Private Shared Sub Light(F As GalroVio.Form1, ParamArray Index() As Integer)
         F.RBAbs.Checked = True
         For Each i In Index
-            Raise(Sliders(F)(i), "OnKeyDown", New KeyEventArgs(Keys.Home))
+            ChannelTests.DragToTop(Sliders(F)(i))
         Next
     End Sub
 

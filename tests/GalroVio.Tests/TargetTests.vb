@@ -113,7 +113,7 @@ Public Class TargetTests
             F.CreateFromCurrentOutputToolStripMenuItem.PerformClick()     ' all channels off: nothing to copy
             Assert.Equal("[none/Unity]", F.TBTargSpec.Text)
             F.RBAbs.Checked = True
-            Raise(Sliders(F)(12), "OnKeyDown", New KeyEventArgs(Keys.Home))   ' 530 nm at full power
+            ChannelTests.DragToTop(Sliders(F)(12))   ' 530 nm at full power
             F.CreateFromCurrentOutputToolStripMenuItem.PerformClick()
             Assert.Equal("[copy of Output]", F.TBTargSpec.Text)
             For nm = 400 To 700 Step 5
