@@ -1,8 +1,6 @@
 ' Stand-in for the chart control, for running under Mono, whose own charting assembly does not work.
 ' An axis: its range (fitted to the data where Minimum or Maximum is NaN), zoom view, pixel
 ' mapping, and the drawing of its grid, ticks, labels and title.
-Imports System.Collections.Generic
-Imports System.Drawing
 
 Namespace System.Windows.Forms.DataVisualization.Charting
 

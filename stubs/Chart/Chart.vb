@@ -1,9 +1,5 @@
 ' Stand-in for the chart control, for running under Mono, whose own charting assembly does not work.
 ' Only what Form1 uses is here: the control, its collections, drawing and drag-to-zoom.
-Imports System.Collections.Generic
-Imports System.ComponentModel
-Imports System.Drawing
-Imports System.Windows.Forms
 
 Namespace System.Windows.Forms.DataVisualization.Charting
 

@@ -1,8 +1,5 @@
 ' Stand-in for the chart control, for running under Mono, whose own charting assembly does not work.
 ' The chart area: its layout, and the drawing of its background, grid, series and axes.
-Imports System.Collections.Generic
-Imports System.Drawing
-Imports System.Drawing.Drawing2D
 
 Namespace System.Windows.Forms.DataVisualization.Charting
 

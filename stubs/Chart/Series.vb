@@ -1,7 +1,5 @@
 ' Stand-in for the chart control, for running under Mono, whose own charting assembly does not work.
 ' Series and their points, the legend, and the enumerations the designer uses.
-Imports System.Collections.Generic
-Imports System.Drawing
 
 Namespace System.Windows.Forms.DataVisualization.Charting
 

@@ -13,13 +13,6 @@
 '   --units 2   a second unit in the chain (SPM 4, so the client enumerates it with "enu")
 '   --data DIR  folder holding cmf2.csv and cmf10.csv (default: the folder of the exe)
 '   --verbose   log every command and reply on standard error
-Option Strict Off
-Option Infer On
-Imports System.Collections.Generic
-Imports System.Globalization
-Imports System.IO
-Imports System.Linq
-Imports System.Text
 
 Module Program
     Public ReadOnly Inv As CultureInfo = CultureInfo.InvariantCulture

@@ -1,5 +1,4 @@
 ' Test helpers: open Form1 in a working folder of its own and drive its controls as a user does.
-Imports System.Reflection
 
 ' WinForms wants one thread: the tests run one after another.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
