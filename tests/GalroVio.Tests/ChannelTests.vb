@@ -69,15 +69,10 @@ Public Class ChannelTests
             Pump(50)
             Assert.Equal(40, Val(F.TBPL.Text), 0)
             If F.LocalSpecOp.Checked Then F.LocalSpecOp.PerformClick()
-            F.Activate()
-            Process.Start("xdotool", "keydown shift").WaitForExit()
-            Pump(200)
-            Try
-                F.SBLevel.Value = F.SBLevel.Maximum + 1 - F.SBLevel.LargeChange - CInt((F.SBLevel.Maximum + 1 - F.SBLevel.LargeChange) * 0.2)
-                Pump(50)
-            Finally
-                Process.Start("xdotool", "keyup shift").WaitForExit()
-            End Try
+            Shifted(Sub()
+                        F.SBLevel.Value = F.SBLevel.Maximum + 1 - F.SBLevel.LargeChange - CInt((F.SBLevel.Maximum + 1 - F.SBLevel.LargeChange) * 0.2)
+                        Pump(50)
+                    End Sub)
             Assert.Equal(20, Val(F.TBPL.Text), 0)
             Assert.Contains("OUTC ", F.TBI.Text)
         Finally

@@ -85,8 +85,7 @@ Public Class CieTests
             Click(F, P)
             Assert.StartsWith("CCS ", F.TBI.Text)
             Dim uv = ToChart(F, P), d = 6 * uv(0) - 16 * uv(1) + 12
-            F.Send("oxy")
-            Dim Got = F.Receive().Split(","c).Select(Function(T) Val(T)).ToArray
+            Dim Got = Ask(F, "oxy").Split(","c).Select(Function(T) Val(T)).ToArray
             Assert.InRange(Math.Abs(Got(0) - 9 * uv(0) / d) + Math.Abs(Got(1) - 4 * uv(1) / d), 0, 0.001)
             Dim Shown = Pair(F, F.TBxy.Text)
             Assert.InRange(Math.Abs(Shown(0) - uv(0)) + Math.Abs(Shown(1) - uv(1)), 0, 0.0015)

@@ -98,6 +98,23 @@ Public Module Harness
         Return F.GetType().GetField(Name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(F)
     End Function
 
+    ''' <summary>Asks the stand-in directly, on the program's open port.</summary>
+    Public Function Ask(F As GalroVio.Form1, Query As String) As String
+        F.Send(Query)
+        Return F.Receive()
+    End Function
+
+    ''' <summary>Runs an action with the Shift key held down.</summary>
+    Public Sub Shifted(A As Action)
+        Process.Start("xdotool", "keydown shift").WaitForExit()
+        Pump(200)
+        Try
+            A()
+        Finally
+            Process.Start("xdotool", "keyup shift").WaitForExit()
+        End Try
+    End Sub
+
     Public Function Sliders(F As GalroVio.Form1) As List(Of AlroTo.AlroTo)
         Return F.Controls.OfType(Of AlroTo.AlroTo).ToList
     End Function

@@ -1,11 +1,6 @@
 ' Settings menu jobs; what goes to the device is read back from the stand-in.
 Public Class SettingsTests
 
-    Private Shared Function Ask(F As GalroVio.Form1, Query As String) As String
-        F.Send(Query)
-        Return F.Receive()
-    End Function
-
     ' Absolute scale, then the given sliders (in wavelength order) at full power.
     Private Shared Sub Light(F As GalroVio.Form1, ParamArray Index() As Integer)
         F.RBAbs.Checked = True

@@ -76,8 +76,7 @@ Public Class TargetTests
             Dim D As String = Field(F, "Delim")
             Assert.Equal("0.313" & D & "0.329", F.TBTargxy.Text)
             Assert.InRange(CDbl(F.TBTargCCT.Text), 6450, 6550)
-            F.Send("txy")
-            Dim T = F.Receive().Split(","c)
+            Dim T = Ask(F, "txy").Split(","c)
             Assert.Equal(0.3127, Val(T(0)), 3)
             Assert.Equal(0.329, Val(T(1)), 3)
             F.CMBIllum.SelectedIndex = 7

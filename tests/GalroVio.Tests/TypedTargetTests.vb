@@ -9,17 +9,6 @@ Public Class TypedTargetTests
         Return F
     End Function
 
-    ''' <summary>Runs an action with the Shift key held down.</summary>
-    Public Shared Sub Shifted(A As Action)
-        Process.Start("xdotool", "keydown shift").WaitForExit()
-        Pump(200)
-        Try
-            A()
-        Finally
-            Process.Start("xdotool", "keyup shift").WaitForExit()
-        End Try
-    End Sub
-
     <Fact>
     Public Sub LevelRadiometricAndPhotometricTargetsOnTheDevice()
         Dim F = OnDevice()
