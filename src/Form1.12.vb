@@ -720,6 +720,17 @@ Go_Again:
         UpdateInfo(False)
     End Sub
 
+    Private Sub MenuTextBox_KeyUp(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles TBBBR.KeyUp, TBWorkDist.KeyUp, TBIrisPos.KeyUp, TBCluster.KeyUp
+        ' Under Mono the drop-down menu takes Enter before the box raises KeyPress, so Enter is
+        ' passed on from KeyUp. On .NET KeyPress already arrives.
+        If e.KeyCode <> Keys.Enter Or Type.GetType("Mono.Runtime") Is Nothing Then Exit Sub
+        Dim Args As New KeyPressEventArgs(ChrW(13))
+        If sender Is TBBBR Then TBBBR_KeyPress(sender, Args)
+        If sender Is TBWorkDist Then TBWorkDist_KeyPress(sender, Args)
+        If sender Is TBIrisPos Then TBIrisPos_KeyPress(sender, Args)
+        If sender Is TBCluster Then TBCluster_KeyPress(sender, Args)
+    End Sub
+
     Private Sub CreateCALDateCRCToolStripMenuItem_Click(sender As Object, e As System.EventArgs) Handles CreateCALDateCRCToolStripMenuItem.Click
         ' CRC32 over every live channel's spectral data, each value as Save sends it.
         Dim CRC As UInteger = &HFFFFFFFFUI

@@ -973,18 +973,20 @@ SDLoaded:
                     ChModified(i) = False
                 Next
 
-                sSend("ccl")
-                sReceive(True, "Ok")
-                Do
-                    s = sReceive(True, "Ok")
-                    If s = "" Then Exit Do
-                    ' The unit reports 1-based channel numbers local to itself; ChBase shifts them
-                    ' into the combined arrays.
-                    Dim ich As Integer = Val(s) - 1 + ChBase
-                    s = Mid(s, InStr(s, ",") + 1) : CCL(ich, 0) = Val(s)
-                    s = Mid(s, InStr(s, ",") + 1) : CCL(ich, 1) = Val(s)
-                    s = Mid(s, InStr(s, ",") + 1) : CCL(ich, 2) = Val(s)
-                Loop
+                If Sim = False Then
+                    sSend("ccl")
+                    sReceive(True, "Ok")
+                    Do
+                        s = sReceive(True, "Ok")
+                        If s = "" Then Exit Do
+                        ' The unit reports 1-based channel numbers local to itself; ChBase shifts them
+                        ' into the combined arrays.
+                        Dim ich As Integer = Val(s) - 1 + ChBase
+                        s = Mid(s, InStr(s, ",") + 1) : CCL(ich, 0) = Val(s)
+                        s = Mid(s, InStr(s, ",") + 1) : CCL(ich, 1) = Val(s)
+                        s = Mid(s, InStr(s, ",") + 1) : CCL(ich, 2) = Val(s)
+                    Loop
+                End If
 
 
                 If Sim = False Then

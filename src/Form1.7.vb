@@ -179,7 +179,8 @@ endp:
     End Sub
 
     Private Sub Form1_Move(sender As Object, e As System.EventArgs) Handles MyBase.Move
-        If Dont Then Exit Sub
+        If FormLeft = -1 Or Dont Then Exit Sub
+        SaveStuff()
     End Sub
 
     Private Sub CMBPreset_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles CMBPreset.SelectedIndexChanged

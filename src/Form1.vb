@@ -241,6 +241,7 @@ Partial Public Class Form1
         ReDim Spectrum(2000), BaseTSP(2000), TSP(2000), Illuminant(2000), ATFCoef(2000)
         ReDim XYZ(2), xy(1), TargXYZ(2)
         FormLeft = -1                               'First run places the window itself
+        SLM = 100                                   'Until a connection reads it
 
         TriStim2Degree = ReadDataTable("cmf2.csv", 1)
         TriStim10Degree = ReadDataTable("cmf10.csv", 1)

@@ -10,4 +10,5 @@ if [ -z "$DISPLAY" ]; then
 fi
 sh stubs/rs7.sh --port-only
 sh stubs/rs7.sh --port-only --port /dev/ttyUSB10 --units 2
-MONO_IOMAP=all LD_PRELOAD="$PWD/stubs/ptyshim/libptyshim.so" dotnet test GalroVio.slnx
+# A test that hangs is stopped and named after two minutes without a finished test.
+MONO_IOMAP=all LD_PRELOAD="$PWD/stubs/ptyshim/libptyshim.so" dotnet test GalroVio.slnx --blame-hang-timeout 2m --blame-hang-dump-type none

@@ -39,16 +39,16 @@ Public Module Harness
 
     Private CachedBin As String
 
-    ''' <summary>Opens the program Offline with a calibration file that a connection wrote.</summary>
-    Public Function Offline() As GalroVio.Form1
-        If CachedBin Is Nothing Then
+    ''' <summary>Opens the program Offline with a calibration file that a connection wrote (the stand-in's, unless given).</summary>
+    Public Function Offline(Optional Written As String = Nothing) As GalroVio.Form1
+        If Written Is Nothing AndAlso CachedBin Is Nothing Then
             Dim F = Connect()
             F.Close()
             CachedBin = Directory.GetFiles(Environment.CurrentDirectory, "SpectralCal_*.bin")(0)
         End If
         Dim Folder = NewFolder()
-        Dim Bin = Path.Combine(Folder, Path.GetFileName(CachedBin))
-        File.Copy(CachedBin, Bin)
+        Dim Bin = Path.Combine(Folder, Path.GetFileName(If(Written, CachedBin)))
+        File.Copy(If(Written, CachedBin), Bin)
         Dim O = Open(Folder, Settings(SimFile:=Bin))
         O.CMBCOMPort.SelectedItem = "Offline"
         Pump(100)
@@ -86,10 +86,10 @@ Public Module Harness
         C.GetType().GetMethod(OnMethod, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(C, {Args})
     End Sub
 
-    ''' <summary>Types text into a box and presses Enter.</summary>
+    ''' <summary>Types text into a box and presses Enter (a menu's box gets only KeyUp for it under Mono).</summary>
     Public Sub Type(TB As Object, Text As String)
         TB.Text = Text
-        Raise(TB, "OnKeyPress", New KeyPressEventArgs(ChrW(13)))
+        If TypeOf TB Is ToolStripTextBox Then Raise(TB, "OnKeyUp", New KeyEventArgs(Keys.Enter)) Else Raise(TB, "OnKeyPress", New KeyPressEventArgs(ChrW(13)))
         Pump(50)
     End Sub
 

@@ -25,4 +25,15 @@ Public Class MultiUnitTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub OfflineWithTheFirstUnitsFileOfAChainRuns()
+        Dim F = Open()
+        F.CMBCOMPort.SelectedItem = Port2
+        Pump(100)
+        F.Close()
+        ' The file says SPM 4, so the offline start walks the second unit's part too.
+        Dim O = Offline(Directory.GetFiles(Environment.CurrentDirectory, "SpectralCal_70421_*.bin")(0))
+        O.Close()
+    End Sub
+
 End Class

@@ -32,4 +32,16 @@ Public Class StartTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub MenusOpenBeforeAnyConnection()
+        Dim F = Open()
+        Try
+            F.SpectralTargetToolStripMenuItem.PerformClick()
+            F.Chroma1976.PerformClick()
+            Pump(50)
+        Finally
+            F.Close()
+        End Try
+    End Sub
+
 End Class

@@ -26,4 +26,22 @@ Public Class WindowTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub AMoveIsRememberedAtTheNextStart()
+        Dim F = Offline()
+        Dim Folder = Environment.CurrentDirectory
+        Dim Place = New Point(F.Left + 40, F.Top + 30)
+        F.Location = Place
+        Pump(50)
+        F.Close()
+        Dim Again = Open(Folder)
+        Try
+            Assert.Equal(Place, Again.Location)
+            Assert.True(Again.TriStimIs2.Checked And Again.PhotoIsMetric.Checked)
+            Assert.StartsWith("OPERATING OFFLINE", Again.TBI.Text)
+        Finally
+            Again.Close()
+        End Try
+    End Sub
+
 End Class
