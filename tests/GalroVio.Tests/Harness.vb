@@ -46,9 +46,9 @@ Public Module Harness
             F.Close()
             CachedBin = Directory.GetFiles(Environment.CurrentDirectory, "SpectralCal_*.bin")(0)
         End If
-        Dim Folder = NewFolder()
-        Dim Bin = Path.Combine(Folder, Path.GetFileName(If(Written, CachedBin)))
-        File.Copy(If(Written, CachedBin), Bin)
+        Dim Source = If(Written, CachedBin), Folder = NewFolder()
+        Dim Bin = Path.Combine(Folder, Path.GetFileName(Source))
+        File.Copy(Source, Bin)
         Dim O = Open(Folder, Settings(SimFile:=Bin))
         O.CMBCOMPort.SelectedItem = "Offline"
         Pump(100)
