@@ -11,9 +11,10 @@ fi
 sh stubs/rs7.sh --port-only
 sh stubs/rs7.sh --port-only --port /dev/ttyUSB10 --units 2
 # A test that hangs is stopped and named after two minutes without a finished test.
-# Now and then Mono's libgdiplus aborts the test host while it frees a font ("Test host process
-# crashed : double free or corruption", GdipDeleteFont in its native stack; ../shared/notes.md). Such
-# a run, where no test failed, is run once more; a failed test fails the run at once.
+# Now and then the Mono test host dies in native code at a random test ("Test host process crashed :
+# double free or corruption" with libgdiplus freeing a font, or "[xcb] Unknown sequence number" from
+# Xlib; ../shared/notes.md). Such a run, where no test failed, is run once more; a failed test fails
+# the run at once.
 log=$(mktemp)
 for try in 1 2; do
     rc=0
