@@ -21,7 +21,6 @@ for try in 1 2; do
     MONO_IOMAP=all LD_PRELOAD="$PWD/stubs/ptyshim/libptyshim.so" dotnet test GalroVio.slnx --blame-hang-timeout 2m --blame-hang-dump-type none >"$log" 2>&1 || rc=$?
     cat "$log"
     [ $rc = 0 ] && exit 0
-    grep -q "Test host process crashed" "$log" && ! grep -q "\[FAIL\]" "$log" || exit $rc
+    [ $try = 1 ] && grep -q "Test host process crashed" "$log" && ! grep -q "\[FAIL\]" "$log" || exit $rc
     echo "tests/run.sh: the test host crashed with no failed test; running the tests once more" >&2
 done
-exit 1
