@@ -119,6 +119,8 @@ Partial Public Class Form1
             Next
             FileClose(F)
         Catch ex As Exception
+            ' The file is closed if it can be; a close that fails too is ignored.
+            Try : FileClose(F) : Catch : End Try
             MsgBox(ex.Message, , Title:="Export Output Spectrum Error")
         End Try
     End Sub
@@ -134,6 +136,8 @@ Partial Public Class Form1
             Next
             FileClose(F)
         Catch ex As Exception
+            ' The file is closed if it can be; a close that fails too is ignored.
+            Try : FileClose(F) : Catch : End Try
             MsgBox(ex.Message, , Title:="Export Target Spectrum Error")
         End Try
 
@@ -211,6 +215,8 @@ Partial Public Class Form1
             Next
             FileClose(F)
         Catch ex As Exception
+            ' The file is closed if it can be; a close that fails too is ignored.
+            Try : FileClose(F) : Catch : End Try
             MsgBox(ex.Message, , Title:="Export Channel Report Error")
         End Try
     End Sub

@@ -30,7 +30,7 @@ Partial Public Class Form1
         For n = 0 To Illuminant.GetUpperBound(0)
             Illuminant(n) = 1
         Next
-        Dont = True
+        Dont = False
 
     End Sub
 
@@ -120,7 +120,7 @@ Partial Public Class Form1
                 Ret = Val2(TBWorkDist.Text) / 150
             End If
             ' Keeps at most three decimals of the F-number.
-            Ret = Val(Ret.ToString("##.###"))
+            Ret = Val(Ret.ToString("##.###", CultureInfo.InvariantCulture))
             TBWorkDist.Text = "F" & Ret & " " & Math.Round(Ret * 150) & "mm"
 
             ' InvariantCulture keeps '.' as the decimal separator in the command whatever the
@@ -247,6 +247,7 @@ Partial Public Class Form1
         Dim b As New SolidBrush(Color.White)
         g.FillEllipse(b, Convert.ToSingle(OX + xy(0) * UV_upH - 3), Convert.ToSingle(OY - xy(1) * UV_upV - 3), 6, 6)
         g.DrawEllipse(p, Convert.ToSingle(OX + xy(0) * UV_upH - 3), Convert.ToSingle(OY - xy(1) * UV_upV - 3), 6, 6)
+        p.Dispose() : b.Dispose()
 
 
     End Sub
@@ -433,6 +434,8 @@ Partial Public Class Form1
         Dim LE As Integer
         Dim Pwr As Double = SCP(chan)
         Dim pchan As Integer = chan
+        ' Every channel's power is restored at the end, a group's other members too.
+        Dim SavedSCP() As Double = CType(SCP.Clone(), Double())
 
         Do
             For x = 0 To 10
@@ -481,6 +484,7 @@ Partial Public Class Form1
                         sdata(chan, x, n) = sdata(chan, x, nm) + (5 - Cnt) / 5 * EndValue
                         If (n / 5) = Int(n / 5) Then UpdatePlotSingle(chan, False)
                         nm -= 1
+                        If Cnt < 5 Then Cnt += 1
                         If nm < MinWL Then Exit For
                     Next
 
@@ -513,7 +517,7 @@ Partial Public Class Form1
             Next
         Loop While chan < NUM_CHAN
 
-        SCP(pchan) = Pwr
+        SCP = SavedSCP
 
         UpdatePlot(False, False, False)
 
@@ -721,6 +725,8 @@ Partial Public Class Form1
         sdataCopy = sdata.Clone
         Dim Pwr As Double = SCP(chan)
         Dim pchan As Integer = chan
+        ' Every channel's power is restored at the end, a group's other members too.
+        Dim SavedSCP() As Double = CType(SCP.Clone(), Double())
 
         Do
             For x = 0 To 12
@@ -753,7 +759,7 @@ Partial Public Class Form1
             Next
         Loop While chan < NUM_CHAN
 
-        SCP(pchan) = Pwr
+        SCP = SavedSCP
 
         UpdatePlot(False, False, False)
 

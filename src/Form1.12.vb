@@ -73,9 +73,12 @@ Partial Public Class Form1
             Dim portName As String = CStr(CMBCOMPort.SelectedItem)
             CMBCOMPort.SelectedIndex = -1
             CMBCOMPort.SelectedItem = "Offline"
-            SP.PortName = portName
-            SP.Open()
-            Sim = False
+            ' The port is opened again only if one was chosen; Offline goes on simulating the file.
+            If portName <> "Offline" AndAlso portName <> "" Then
+                SP.PortName = portName
+                SP.Open()
+                Sim = False
+            End If
         End If
     End Sub
 

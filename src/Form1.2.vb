@@ -30,11 +30,11 @@ Partial Public Class Form1
         End If
 
         Dim Iris As Double = IrisPos
-        ' Only the low end is clamped. An iris position above the last entry matches no pair and
-        ' the function returns 0.
+        ' An iris position outside the table reads its first or last row.
         If Iris < RadToIrradIris(0) Then
             Iris = RadToIrradIris(0)
         End If
+        If Iris > RadToIrradIris(RadToIrradIris.GetUpperBound(0)) Then Iris = RadToIrradIris(RadToIrradIris.GetUpperBound(0))
         For I = 0 To RadToIrradIris.GetUpperBound(0) - 1
             If Iris >= RadToIrradIris(I) And Iris <= RadToIrradIris(I + 1) Then
                 IrisFrac = (Iris - RadToIrradIris(I)) / (RadToIrradIris(I + 1) - RadToIrradIris(I))

@@ -67,7 +67,7 @@ Partial Public Class Form1
 
                                 NewCCLLine = Mid(NewCCLLine, InStr(NewCCLLine.ToUpper, "CCL") + 3)
 
-                                NewCCLLine.Trim()
+                                NewCCLLine = NewCCLLine.Trim()
                                 Dim del As Char = " "c
                                 If InStr(NewCCLLine, ",") Then del = ","
                                 ' Fields are channel then three values. They are comma-separated
@@ -621,7 +621,7 @@ Connected:
                             'Disregard if version is later than 1
                             If SDFV > 1 Then
                                 MsgBox("Spectral data file is of a later format and cannot be used.", vbOKOnly, Title:="Error Loading Spectral Calibration Data File")
-                                Exit Sub
+                                TBI.Text = "" : GoTo Fini
                             End If
 
 
@@ -692,7 +692,7 @@ Connected:
                                         If StartWL <> 0 Then
                                             If StartWL < 200 Or StartWL > ITS_A_WHITE_LED Or NumWLs > 1801 Then
                                                 MsgBox("Error reading SpectralData.bin file at channel " & ch + 1 & ", level " & l & vbNewLine & "Start WL = " & StartWL & vbNewLine & "   Count = " & NumWLs)
-                                                Exit Sub
+                                                TBI.Text = "" : GoTo Fini
                                             End If
                                             For i As Integer = 0 To ITS_A_WHITE_LED : sdata(ch, l, i) = 0 : Next
                                             For i As Integer = StartWL To StartWL + NumWLs - 1 : sdata(ch, l, i) = SDF.ReadSingle : Next
@@ -1005,7 +1005,7 @@ SDLoaded:
                             'Disregard if version is later than 1
                             If SDFV > 1 Then
                                 MsgBox("Spectral data file is of a later format and cannot be used.", vbOKOnly, Title:="Error Loading Spectral Calibration Data File")
-                                Exit Sub
+                                TBI.Text = "" : GoTo Fini
                             End If
 
                             Dim TmpMinWL As Integer = SDF.ReadInt32
@@ -1067,7 +1067,7 @@ SDLoaded:
                                         If StartWL <> 0 Then
                                             If StartWL < 200 Or StartWL > ITS_A_WHITE_LED Or NumWLs > 1801 Then
                                                 MsgBox("Error reading SpectralData.bin file at channel " & ch + 1 & ", level " & l & vbNewLine & "Start WL = " & StartWL & vbNewLine & "   Count = " & NumWLs)
-                                                Exit Sub
+                                                TBI.Text = "" : GoTo Fini
                                             End If
                                             For i As Integer = 0 To ITS_A_WHITE_LED : sdata(ch, l, i) = 0 : Next
                                             For i As Integer = StartWL To StartWL + NumWLs - 1 : sdata(ch, l, i) = SDF.ReadSingle : Next
@@ -1098,7 +1098,7 @@ NextChannel3:
                         If CCL(ch, 0) <> 0 Then
                             TBI.Text = "PLEASE WAIT - PERFORMING SPECTRAL CAL SYNC CH" & (ch Mod PHY_CHAN + 1)
                             Dim NUML As Integer = 11
-                            If SCH > 0 Then NUML = NUM_LEVEL
+                            If SCH2 > 0 Then NUML = NUM_LEVEL
 
                             For l As Integer = 0 To NUML - 1
 
@@ -1113,14 +1113,14 @@ NextChannel3:
                                 sSend("get" & (ch Mod PHY_CHAN + 1) & " " & l)
                                 sReceiveOK()
 
-                                If SCH = 0 Then
+                                If SCH2 = 0 Then
                                     sSend("tsp")
                                     sReceive(True, "Ok")
                                     For i As Integer = MinWL2 To MaxWL2 - 1 : sdata(ch, l, i) = Val(SP.ReadTo(",")) : Next
                                     TBPL.Text = ch
                                     TBPL.Update()
 
-                                    sdata(ch, l, MaxWL) = Val(SP.ReadTo(vbCrLf))
+                                    sdata(ch, l, MaxWL2) = Val(SP.ReadTo(vbCrLf))
                                     sdata(ch, l, 0) = 0
 
                                 Else
@@ -1168,12 +1168,12 @@ NextChannel3:
 
 
                         Dim NUML As Integer = 11
-                        If SCH > 0 Then NUML = NUM_LEVEL
+                        If SCH2 > 0 Then NUML = NUM_LEVEL
 
                         For ch As Integer = ChBase To ChLimit - 1
                             If CCL(ch, 0) = 0 Then GoTo NextChannel4
                             For l As Integer = 0 To NUML - 1
-                                If SCH = 0 Then
+                                If SCH2 = 0 Then
                                     For i As Integer = MinWL To MaxWL : SDF.Write(Convert.ToSingle(sdata(ch, l, i))) : Next
                                 Else
                                     Dim i As Integer

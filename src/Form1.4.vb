@@ -77,6 +77,8 @@ Partial Public Class Form1
             LTargP.Text = LabelP.Text
             Chart1.ChartAreas(0).AxisY.Title = "?"
         End If
+        ' The previous diagram's bitmap is released before the next one is made.
+        If PBCIE.Image IsNot Nothing Then PBCIE.Image.Dispose()
         If Chroma1931.Checked Then
             ' Resource names carry the root namespace prefix, so a renamed namespace breaks these
             ' lookups.
@@ -381,7 +383,7 @@ Partial Public Class Form1
         ' its channel. Channels with a wavelength of zero sort to the front.
         System.Array.Sort(LinCopy, WLList)
         For ch = 0 To NUM_CHAN - 1
-            Console.WriteLine(CStr(WLList(ch) + 1) + "    " + CStr(LinCopy(WLList(ch))))
+            Console.WriteLine(CStr(WLList(ch) + 1) + "    " + CStr(LinCopy(ch)))
         Next
 
         ' First, determine how many CHs will be live CHs

@@ -40,11 +40,10 @@ Partial Public Class Form1
         ' Spectrum is indexed by nm, so the plot range must lie within its bounds. Only
         ' MinWL..MaxWL hold data; the rest is 0.
         For I = NUDPlotStartWL.Value To NUDPlotEndWL.Value
+            ' On a log axis, points that are not positive are skipped.
             If CBLog.Checked Then
                 If Spectrum(I) > 0 Then
                     Chart1.Series(65).Points.AddXY(CType(I, Double), Spectrum(I))
-                Else
-                    Chart1.Series(65).Points.AddXY(CType(I, Double), 0.0)
                 End If
             Else
                 Chart1.Series(65).Points.AddXY(CType(I, Double), Spectrum(I))
@@ -57,6 +56,7 @@ Partial Public Class Form1
 
     Sub ModPlot()
         If NUDPlotEndWL.Value = 0 Then
+            Chart1.Series.ResumeUpdates()
             Exit Sub
         End If
         Chart1.ChartAreas(0).AxisX.Minimum = CType(NUDPlotStartWL.Value, Double)
@@ -573,11 +573,11 @@ Partial Public Class Form1
         Dim RGB(2) As Integer
         Dim MaxRGB As Integer
 
-        ' Either value above ITS_A_WHITE_LED selects this branch, but the temperature used is
-        ' always wavelength.
+        ' Either value above ITS_A_WHITE_LED selects this branch. The temperature used is
+        ' wavelength when that is one, else the nominal CCT.
         If wavelength > ITS_A_WHITE_LED Or nomWL > ITS_A_WHITE_LED Then
             Dim xy(1) As Double
-            xy = CCTtoxy(wavelength)
+            xy = CCTtoxy(If(wavelength > ITS_A_WHITE_LED, wavelength, nomWL))
             HSV(1) = 100
             xy_to_XYZ(xy, HSV)
             XYZtoRGB(HSV)

@@ -21,6 +21,7 @@ Partial Public Class Form1
                 'Note: Color correct for current spectrum, not absolute
                 'Note: PowerLevel is in mW/m^2/nm; convert to uW/cm^2/nm 
                 Dim spec() = GenSpectrum(LSQ_pwr, False)
+                If spec.Sum = 0 Then GoTo endp
                 Dim SpecInt As Double = PowerLevel / spec.Sum '/m^2 --> 1/cm^2
                 For i = 0 To (NUM_CHAN - 1)
                     LSQ_pwr(i) = LSQ_pwr(i) * SpecInt
@@ -273,7 +274,7 @@ endp:
                 TBI.Text = ""
                 UN = NumUN
                 While UN >= 1
-                    If Not PreMakeItSo("SPR " & PREString, True, UN, 500) Then Exit Sub
+                    If Not PreMakeItSo("SPR " & PREString, True, UN, 500) Then BStore.BackColor = Color.AliceBlue : Exit Sub
                     UN -= 1
                 End While
                 Try

@@ -155,8 +155,10 @@ Partial Public Class Form1
             End If
         Else
 
-            ' A nonzero color_correct result means it did not converge, so nothing is applied.
-            If DoNNLS(BFM) = 0 AndAlso CBCCS.Checked Then UpdatePlot(False, False, False) : UpdateInfo(False) : If color_correct(LSQ_pwr, TargXYZ) Then Exit Sub
+            ' A nonzero DoNNLS or color_correct result means it did not converge, so nothing is
+            ' applied.
+            If DoNNLS(BFM) <> 0 Then BlinkTBI("?13 - tristimulus will not converge", True) : Exit Sub
+            If CBCCS.Checked Then UpdatePlot(False, False, False) : UpdateInfo(False) : If color_correct(LSQ_pwr, TargXYZ) Then Exit Sub
             If BFM Then
                 Dim I As Double = SLM / LSQ_pwr.Max
                 For X As Integer = 0 To NUM_CHAN - 1 Step 1
@@ -564,6 +566,8 @@ label20:
                         i = index(jj)
                         If x(i) <= 0 Then
                             allpos = 0
+                            ' jj is left one below the column, as the alpha search leaves it.
+                            jj -= 1
                             Exit For
                         End If
                     Next jj
@@ -656,11 +660,13 @@ label20:
                         Dim magni3 As Double = Math.Sqrt(scaledX ^ 2 + scaledY ^ 2 + scaledZ ^ 2)
                         Dim AngBetw, magni2 As Double
                         Try
-                            AngBetw = Math.Acos((RzXYZ(0) * scaledX + RzXYZ(1) * scaledY + RzXYZ(2) * scaledZ) / (magni1 * magni3))
+                            AngBetw = Math.Acos(Math.Min(1.0, (RzXYZ(0) * scaledX + RzXYZ(1) * scaledY + RzXYZ(2) * scaledZ) / (magni1 * magni3)))
                             ' Projection of the target-scaled vector onto the channel's own XYZ,
                             ' reduced to dot(Rz, scaled) / |Rz|^2, e.g. Rz (1,1,0) scaled to
                             ' (2,1,0) gives 1.5.
                             magni2 = magni3 * Math.Cos(AngBetw) / magni1
+                            ' Division by a zero magnitude gives NaN in Double, not an exception.
+                            If Double.IsNaN(magni2) Then magni2 = 1.0
                         Catch ex As Exception 'if div by 0 then
                             magni2 = 1.0
                         End Try

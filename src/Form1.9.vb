@@ -65,8 +65,8 @@ Partial Public Class Form1
             Exit Sub
         End If
 
-        ' Nothing gives 0 for an Integer. Only the branch below 0.001 sets a, so the general case
-        ' at the end blends rows 0 and 1.
+        ' Nothing gives 0 for an Integer. The branches below 0.001 and above 0.1 set a; otherwise
+        ' the general case at the end blends rows 0 and 1.
         Dim a As Integer = Nothing
         Dim b As Double = Nothing
 
@@ -117,9 +117,13 @@ Partial Public Class Form1
                 XYZ(2) = CHXYZ(chan0, 12, 2) + (CHXYZ(chan0, 0, 2) - CHXYZ(chan0, 12, 2)) * b
             End If
             Exit Sub
-        Else
+        ElseIf pwr <= 0.1 Then
             ' b is 0 at a scaled power of 0.01 and 1 at 0.1.
             b = (pwr - 0.01) / 0.09
+        Else
+            ' Row k is k tenths: 0.35 blends rows 3 and 4 with b = 0.5.
+            a = Int(pwr * 10)
+            b = pwr * 10 - a
         End If
 
         XYZ(0) = CHXYZ(chan0, a, 0) + (CHXYZ(chan0, a + 1, 0) - CHXYZ(chan0, a, 0)) * b

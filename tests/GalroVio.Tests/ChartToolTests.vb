@@ -109,6 +109,17 @@ Public Class ChartToolTests
             Assert.NotEqual(B(C, 10, Nm), S(C, 10, Nm))
             Assert.Equal(B(C, 10, Nm + 1), S(C, 10, Nm + 1))
             Assert.Equal(B(C, 3, Nm), S(C, 3, Nm))
+            ' On a log axis a single channel's plot leaves out the points that are not positive.
+            F.CBLog.Checked = True
+            F.UpdatePlotSingle(C)
+            Dim Ys = F.Chart1.Series(65).Points.YValues
+            Assert.True(Ys.Count > 0 AndAlso Ys.All(Function(V) V > 0))
+            ' On a group every member's power is as it was before.
+            F.CBLog.Checked = False
+            Dim Group = Lit(F, 450), Before = CType(CType(Field(F, "SCP"), Double()).Clone, Double())
+            RightClick(F, 450)
+            F.InterpToolStripMenuItem.PerformClick()
+            Assert.Equal(Before, CType(Field(F, "SCP"), Double()))
         Finally
             F.Close()
         End Try
@@ -151,6 +162,15 @@ Public Class ChartToolTests
             Assert.InRange(S(C, 10, 495) / B(C, 10, 495), 0.8, 1.25)
             Assert.Equal(Cut(C, 0, 495), S(C, 0, 495))
             Assert.Equal(Cut(C, 10, 540), S(C, 10, 540))
+            ' Left of the peak the right flank is rebuilt, and the step where the copy joins fades
+            ' out: its far tail is as dark as the left one.
+            RightClick(F, 530)
+            F.ZeroRightTSMI.PerformClick()
+            RightClick(F, 505)
+            F.MirrorToolStripMenuItem.PerformClick()
+            S = Data(F)
+            Assert.True(S(C, 10, 540) > 0)
+            Assert.InRange(S(C, 10, 600), 0, S(C, 10, 520) / 100)
         Finally
             F.Close()
         End Try
@@ -188,24 +208,26 @@ Public Class ChartToolTests
     End Sub
 
     <Fact>
-    Public Sub LoadedCalibrationFileReplacesTheSpectraAndKeepsThePortOpen()
-        Dim F = Tools(Connect())
-        Try
-            Dim Bin = Directory.GetFiles(Environment.CurrentDirectory, "SpectralCal_*.bin")(0)
-            Dim Copy = Path.Combine(NewFolder(), Path.GetFileName(Bin)), Bytes = File.ReadAllBytes(Bin)
-            ' After the 15-byte header and 64 CCL entries: channel 1, level 0, its start and count, then values.
-            Dim Start = BitConverter.ToUInt16(Bytes, 783)
-            BitConverter.GetBytes(12345.0F).CopyTo(Bytes, 787)
-            File.WriteAllBytes(Copy, Bytes)
-            F.OFDSpecData.FileName = Copy
-            AnswerNextDialog()
-            F.LoadSpectralCalibrationFileToolStripMenuItem.PerformClick()
-            Assert.Equal(12345, Data(F)(0, 0, Start))
-            Assert.True(F.SP.IsOpen)
-            Assert.False(CBool(Field(F, "Sim")))
-        Finally
-            F.Close()
-        End Try
+    Public Sub LoadedCalibrationFileReplacesTheSpectraAndKeepsThePortOpenOrOffline()
+        For Each Online In {True, False}
+            Dim F = Tools(If(Online, Connect(), Offline()))
+            Try
+                Dim Bin = Directory.GetFiles(Environment.CurrentDirectory, "SpectralCal_*.bin")(0)
+                Dim Copy = Path.Combine(NewFolder(), Path.GetFileName(Bin)), Bytes = File.ReadAllBytes(Bin)
+                ' After the 15-byte header and 64 CCL entries: channel 1, level 0, its start and count, then values.
+                Dim Start = BitConverter.ToUInt16(Bytes, 783)
+                BitConverter.GetBytes(12345.0F).CopyTo(Bytes, 787)
+                File.WriteAllBytes(Copy, Bytes)
+                F.OFDSpecData.FileName = Copy
+                AnswerNextDialog()
+                F.LoadSpectralCalibrationFileToolStripMenuItem.PerformClick()
+                Assert.Equal(12345, Data(F)(0, 0, Start))
+                Assert.Equal(Online, F.SP.IsOpen)
+                Assert.Equal(Not Online, CBool(Field(F, "Sim")))
+            Finally
+                F.Close()
+            End Try
+        Next
     End Sub
 
     ' Saving a calibration to the RS-7 (SaveSpectralCalibrationToRS7ToolStripMenuItem) starts with

@@ -72,6 +72,21 @@ Public Class ColorRuleTests
     End Sub
 
     <Fact>
+    Public Sub ChannelTristimulusAndColourComeFromTheRightRows()
+        Dim F = Offline()
+        Try
+            Dim T = CType(Field(F, "CHXYZ"), Double(,,)), Out(2) As Double
+            ' 55% lies halfway between the 50% and 60% rows.
+            F.CHXYZinterp(12, 55, Out)
+            Assert.Equal((T(12, 5, 1) + T(12, 6, 1)) / 2, Out(1), 9)
+            ' A white channel measured in nm takes its colour from its nominal CCT.
+            Assert.All(F.PeakToRGB(450, 3000), Sub(V) Assert.InRange(V, 0, 255))
+        Finally
+            F.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub EnglishUnitsConvertLuxAndNitsButNotFlux()
         Dim F = Offline()
         Dim Bin = Directory.GetFiles(Environment.CurrentDirectory, "SpectralCal_*.bin")(0)

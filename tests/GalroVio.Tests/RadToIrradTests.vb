@@ -17,6 +17,8 @@ Public Class RadToIrradTests
             Assert.Equal((T(0, 1) + T(0, 2)) / 2, Factor(F, "125000", "0%"), 9)
             ' 1000 mm is twice the last distance, 500 mm.
             Assert.Equal(T(0, 9) / 4, Factor(F, "1000000", "0%"), 9)
+            ' An iris above the last entry reads the last row.
+            Assert.Equal((T(9, 1) + T(9, 2)) / 2, Factor(F, "125000", "20000"), 9)
         Finally
             F.Close()
         End Try

@@ -126,6 +126,26 @@ Public Class SettingsTests
     End Sub
 
     <Fact>
+    Public Sub FNumberKeepsItsDecimalsOnACommaLocale()
+        Dim F = Offline()
+        Dim Bytes = File.ReadAllBytes(Directory.GetFiles(Environment.CurrentDirectory, "SpectralCal_*.bin")(0))
+        F.Close()
+        Bytes(13) = 9      ' EQP 9: the distance is entered as an F-number
+        Dim Bin = Path.Combine(NewFolder(), "SpectralCal_70421_FNU.bin")
+        File.WriteAllBytes(Bin, Bytes)
+        F = Offline(Bin)
+        Dim Culture = Threading.Thread.CurrentThread.CurrentCulture
+        Try
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+            Type(F.TBWorkDist, "F2.5")
+            Assert.EndsWith(" 375mm", F.TBWorkDist.Text)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = Culture
+            F.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub FeedbackIsSwitchedOnTheDevice()
         Dim F = Connect()
         Try

@@ -62,6 +62,9 @@ Public Class TargetTests
             Assert.Equal(0.8875, Y(F, 1, 455), 6)
             F.CMBIllum.SelectedIndex = 0            ' A, whose peak in the table is 261.6 at 830 nm
             Assert.Equal(0.914 * 92.912 / 261.6, Y(F, 1, 550), 6)
+            ' Clearing the illuminant leaves the chart's and the diagram's handlers working.
+            F.Kill_Illuminant()
+            Assert.False(CBool(Field(F, "Dont")))
         Finally
             F.Close()
         End Try
