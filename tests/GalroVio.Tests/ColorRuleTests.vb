@@ -66,6 +66,13 @@ Public Class ColorRuleTests
             Assert.Equal(1.0, x(0), 9)
             Assert.Equal(0.0, x(1))
             Assert.Equal(1.0, r, 9)
+            ' A step that takes two coefficients to 0 at once drops both: b is exactly the middle
+            ' column.
+            Dim x3(2) As Double
+            Assert.Equal(0, F.nnls({-2.0, 3, 3, -1, 2, 1, -2, 3, -1}, 3, 3, {-1.0, 2, 1}, x3, r))
+            Assert.Equal(0.0, x3(0), 9)
+            Assert.Equal(1.0, x3(1), 9)
+            Assert.Equal(0.0, r, 9)
         Finally
             F.Close()
         End Try
