@@ -433,7 +433,6 @@ Partial Public Class Form1
         sdataCopy = sdata.Clone
         Dim LE As Integer
         Dim Pwr As Double = SCP(chan)
-        Dim pchan As Integer = chan
         ' Every channel's power is restored at the end, a group's other members too.
         Dim SavedSCP() As Double = CType(SCP.Clone(), Double())
 
@@ -723,8 +722,6 @@ Partial Public Class Form1
 
 
         sdataCopy = sdata.Clone
-        Dim Pwr As Double = SCP(chan)
-        Dim pchan As Integer = chan
         ' Every channel's power is restored at the end, a group's other members too.
         Dim SavedSCP() As Double = CType(SCP.Clone(), Double())
 

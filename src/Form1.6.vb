@@ -41,13 +41,7 @@ Partial Public Class Form1
         ' MinWL..MaxWL hold data; the rest is 0.
         For I = NUDPlotStartWL.Value To NUDPlotEndWL.Value
             ' On a log axis, points that are not positive are skipped.
-            If CBLog.Checked Then
-                If Spectrum(I) > 0 Then
-                    Chart1.Series(65).Points.AddXY(CType(I, Double), Spectrum(I))
-                End If
-            Else
-                Chart1.Series(65).Points.AddXY(CType(I, Double), Spectrum(I))
-            End If
+            If Spectrum(I) > 0 Or Not CBLog.Checked Then Chart1.Series(65).Points.AddXY(CType(I, Double), Spectrum(I))
         Next
 
         ModPlot()

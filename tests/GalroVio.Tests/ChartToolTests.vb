@@ -116,7 +116,8 @@ Public Class ChartToolTests
             Assert.True(Ys.Count > 0 AndAlso Ys.All(Function(V) V > 0))
             ' On a group every member's power is as it was before.
             F.CBLog.Checked = False
-            Dim Group = Lit(F, 450), Before = CType(CType(Field(F, "SCP"), Double()).Clone, Double())
+            Lit(F, 450)
+            Dim Before = CType(CType(Field(F, "SCP"), Double()).Clone, Double())
             RightClick(F, 450)
             F.InterpToolStripMenuItem.PerformClick()
             Assert.Equal(Before, CType(Field(F, "SCP"), Double()))
