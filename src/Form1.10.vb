@@ -13,7 +13,7 @@ Partial Public Class Form1
         ' only allow the units digit of the TB text to change with the mouse wheel
         ' move a string cursor to the top to reset it and also set it here before you use this
         ' generally, we only care about the current cursor position relative to the text entry here
-        Dim tb As TextBox, sm, s1, Delt As String, Change, i, OK As Integer
+        Dim tb As TextBox, sm, s1, Delt As String, Change, i, Digit As Integer
         tb = sender
         ' In VB string comparison Nothing equals "", so an empty box also returns here.
         If tb.Text = Nothing Then Return
@@ -36,16 +36,16 @@ Partial Public Class Form1
             If Change = 0 Or L = Delim Then Exit For
             If "" & L >= "0" And "" & L <= "9" Then
                 ' change L and propagate the change
-                OK = Val(L) + Change
+                Digit = Val(L) + Change
                 Change = 0
-                If OK < 0 Then
-                    OK = OK + 10
+                If Digit < 0 Then
+                    Digit = Digit + 10
                     Change = -1
-                ElseIf OK >= 10 Then
-                    OK = OK - 10
+                ElseIf Digit >= 10 Then
+                    Digit = Digit - 10
                     Change = 1
                 End If
-                L = OK.ToString
+                L = Digit.ToString
             End If
             Delt = L & Delt
         Next
@@ -144,7 +144,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub ChannelReportToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ChannelReportToolStripMenuItem.Click
-        Dim NomP As String, jj, i, j, ip, lp, F As Integer, Extra As String
+        Dim NomP As String, i, j, ip, lp, F As Integer, Extra As String
         If SFD1.ShowDialog <> Windows.Forms.DialogResult.OK Then Return
         ' This maps PTY to the same label that find_peakWL uses for "1" and "2", with any other
         ' value meaning centroid.
@@ -453,8 +453,6 @@ Partial Public Class Form1
 
     Private Sub TBAlarm_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles TextBox5.MouseDown, TBAlarm.MouseDown
         PreMakeItSo("ALA C", False, 1, 500)
-        Dim tb5 As TextBox
-        tb5 = sender
         Label3.Focus() ' to clear SBCH selection
     End Sub
 

@@ -50,7 +50,7 @@ Partial Public Class Form1
         SaveStuff()
 
 
-        MakeItSo("IRR 0", False, False, ITS_A_WHITE_LED, 1)
+        MakeItSo("IRR 0", False, False, 2000, 1)
 
 
         SetPhotoUnitsText()
@@ -67,7 +67,7 @@ Partial Public Class Form1
         RadiantSource.Checked = False
         IrradiantSource.Checked = True
 
-        If Not MakeItSo("IRR " & Val2(TBWorkDist.Text), False, False, ITS_A_WHITE_LED, 1) Then Exit Sub
+        If Not MakeItSo("IRR " & Val2(TBWorkDist.Text), False, False, 2000, 1) Then Exit Sub
 
         Dim Ret As Double = FetchSetting("IRRC", "-1")
 
@@ -109,7 +109,7 @@ Partial Public Class Form1
             TBWorkDist.Text = Int(Val2(TBWorkDist.Text)) & "mm"
             RadiantSource.Checked = False
             IrradiantSource.Checked = True
-            If Not MakeItSo("IRR " & Val2(TBWorkDist.Text), False, False, ITS_A_WHITE_LED, 1) Then SettingsToolStripMenuItem.HideDropDown() : Exit Sub
+            If Not MakeItSo("IRR " & Val2(TBWorkDist.Text), False, False, 2000, 1) Then SettingsToolStripMenuItem.HideDropDown() : Exit Sub
         ElseIf EQP = 9 Then
             Dim Ret As Double
             ' For EQP 9 an entry starting with F is an F-number. Otherwise it is millimetres
@@ -125,7 +125,7 @@ Partial Public Class Form1
 
             ' InvariantCulture keeps '.' as the decimal separator in the command whatever the
             ' locale.
-            If MakeItSo("FNU " & Ret.ToString(CultureInfo.InvariantCulture), False, False, ITS_A_WHITE_LED, 1) = False Then SettingsToolStripMenuItem.HideDropDown() : Exit Sub
+            If MakeItSo("FNU " & Ret.ToString(CultureInfo.InvariantCulture), False, False, 2000, 1) = False Then SettingsToolStripMenuItem.HideDropDown() : Exit Sub
         Else
             SettingsToolStripMenuItem.HideDropDown()
             Exit Sub
@@ -156,9 +156,8 @@ Partial Public Class Form1
         End If
 
         TBIrisPos.Text = Val2(TBIrisPos.Text) & "%"
-        Dim IP As Double = Val2(TBIrisPos.Text)
 
-        If Not MakeItSo("IRI " & IP.ToString(CultureInfo.InvariantCulture), False, False, ITS_A_WHITE_LED, 1) Then Exit Sub
+        If Not MakeItSo("IRI " & Val2(TBIrisPos.Text).ToString(CultureInfo.InvariantCulture), False, False, 2000, 1) Then Exit Sub
 
 
         Dim Result As Double = FetchSetting("IRRC", "-1")
@@ -286,9 +285,8 @@ Partial Public Class Form1
             NXYZ(1) = XYZ(1)
             xy_to_XYZ(xy, NXYZ)
             Array.Copy(SCPSnapshot, LSQ_pwr, NUM_CHAN)
-            Dim Fail As Integer = color_correct(LSQ_pwr, NXYZ)
 
-            If Fail Then Exit Sub
+            If color_correct(LSQ_pwr, NXYZ) Then Exit Sub
 
             ' Scales the solved powers so the computed lux equals the present Y, which keeps the
             ' luminance and changes only the chromaticity. Example: Y = 500 and a solution giving
@@ -408,23 +406,23 @@ Partial Public Class Form1
     Private Sub MirrorToolStripMenuItem_Click(sender As Object, e As System.EventArgs) Handles MirrorToolStripMenuItem.Click
 
         Dim chan As Integer
-        Dim is_arr As Integer
+        Dim grp As Integer
 
         For chan = 0 To NUM_CHAN - 1
             If SCP(chan) <> 0 Then Exit For
         Next
 
-        is_arr = CCL(chan, 2)
-        If is_arr > 0 Then
+        grp = CCL(chan, 2)
+        If grp > 0 Then
             For chan = 0 To NUM_CHAN - 1
-                If CCL(chan, 2) = is_arr Then Exit For
+                If CCL(chan, 2) = grp Then Exit For
             Next
         End If
 
 
         '----------------------------------------------------------------------------
 
-        Dim ColumnSum As Double
+        Dim MinDiff As Double
         Dim Peak As Double
         Dim Peaknm As Integer
 
@@ -451,9 +449,9 @@ Partial Public Class Form1
                 ' the peak. The offset (5 - Cnt) / 5 * EndValue fades the step at LE over five
                 ' points: 0.8, 0.6, 0.4, 0.2, then 0.
                 If Peaknm < nm Then
-                    ColumnSum = 99999999.0
+                    MinDiff = 99999999.0
                     For n = Peaknm To MinWL Step -1
-                        If Math.Abs(sdata(chan, x, n) - sdata(chan, x, nm)) < ColumnSum Then ColumnSum = Math.Abs(sdata(chan, x, n) - sdata(chan, x, nm)) : LE = n
+                        If Math.Abs(sdata(chan, x, n) - sdata(chan, x, nm)) < MinDiff Then MinDiff = Math.Abs(sdata(chan, x, n) - sdata(chan, x, nm)) : LE = n
                     Next
 
                     Dim EndValue As Double = sdata(chan, x, LE) - sdata(chan, x, nm)
@@ -471,9 +469,9 @@ Partial Public Class Form1
 
                     nm = Peak
                 Else
-                    ColumnSum = 99999999.0
+                    MinDiff = 99999999.0
                     For n = Peaknm To MaxWL
-                        If Math.Abs(sdata(chan, x, n) - sdata(chan, x, nm)) < ColumnSum Then ColumnSum = Math.Abs(sdata(chan, x, n) - sdata(chan, x, nm)) : LE = n
+                        If Math.Abs(sdata(chan, x, n) - sdata(chan, x, nm)) < MinDiff Then MinDiff = Math.Abs(sdata(chan, x, n) - sdata(chan, x, nm)) : LE = n
                     Next
 
                     Dim EndValue As Double = sdata(chan, x, LE) - sdata(chan, x, nm)
@@ -492,15 +490,15 @@ Partial Public Class Form1
                 End If
 
 
-                ' Mean is indexed by wavelength, so LE + 10 must not exceed 2000. The 5-point
+                ' Unsmoothed is indexed by wavelength, so LE + 10 must not exceed 2000. The 5-point
                 ' average over LE ± 5 reads from this copy, so every point is averaged from
                 ' pre-smoothing values. Example: 10, 12, 20, 12, 10 gives 12.8 at the centre.
-                Dim Mean(2000) As Double
+                Dim Unsmoothed(2000) As Double
                 For n = LE - 10 To LE + 10
-                    Mean(n) = sdata(chan, x, n)
+                    Unsmoothed(n) = sdata(chan, x, n)
                 Next
                 For n = LE - 5 To LE + 5
-                    sdata(chan, x, n) = (Mean(n - 2) + Mean(n - 1) + Mean(n) + Mean(n + 1) + Mean(n + 2)) / 5
+                    sdata(chan, x, n) = (Unsmoothed(n - 2) + Unsmoothed(n - 1) + Unsmoothed(n) + Unsmoothed(n + 1) + Unsmoothed(n + 2)) / 5
                     UpdatePlotSingle(chan, False)
                 Next
                 Thread.Sleep(200)
@@ -512,7 +510,7 @@ Partial Public Class Form1
             ' the same CCL(,2) value, and the loop ends when none is left (chan = NUM_CHAN).
             If CCL(chan, 2) <= 0 Then Exit Do
             For chan = chan + 1 To NUM_CHAN - 1
-                If CCL(chan, 2) = is_arr Then Exit For
+                If CCL(chan, 2) = grp Then Exit For
             Next
         Loop While chan < NUM_CHAN
 
@@ -582,7 +580,7 @@ Partial Public Class Form1
 
 
         Dim chan As Integer
-        Dim is_arr As Integer
+        Dim grp As Integer
 
         For chan = 0 To NUM_CHAN - 1
             If SCP(chan) <> 0 Then Exit For
@@ -592,10 +590,10 @@ Partial Public Class Form1
         ' The power is saved in Pwr first and restored to pchan at the end.
         SCP(chan) = 0 'turn it off after saving it.
 
-        is_arr = CCL(chan, 2)
-        If is_arr > 0 Then
+        grp = CCL(chan, 2)
+        If grp > 0 Then
             For chan = 0 To NUM_CHAN - 1
-                If CCL(chan, 2) = is_arr Then Exit For
+                If CCL(chan, 2) = grp Then Exit For
             Next
         End If
 
@@ -626,7 +624,7 @@ Partial Public Class Form1
 
         Do
             ' Boxcar and interpolation cover levels 0 to 12. Mirror covers only 0 to 10.
-            For x = 0 To 12
+            For x = 0 To NUM_LEVEL - 1
 
 
                 ' In current-scan-only mode the loop variable jumps to the current power's level,
@@ -692,7 +690,7 @@ Partial Public Class Form1
 
             If CCL(chan, 2) <= 0 Then Exit Do
             For chan = chan + 1 To NUM_CHAN - 1
-                If CCL(chan, 2) = is_arr Then Exit For
+                If CCL(chan, 2) = grp Then Exit For
             Next
         Loop While chan < NUM_CHAN
 
@@ -708,15 +706,15 @@ Partial Public Class Form1
 
 
         Dim chan As Integer
-        Dim is_arr As Integer
+        Dim grp As Integer
         For chan = 0 To NUM_CHAN - 1
             If SCP(chan) <> 0 Then Exit For
         Next
 
-        is_arr = CCL(chan, 2)
-        If is_arr > 0 Then
+        grp = CCL(chan, 2)
+        If grp > 0 Then
             For chan = 0 To NUM_CHAN - 1
-                If CCL(chan, 2) = is_arr Then Exit For
+                If CCL(chan, 2) = grp Then Exit For
             Next
         End If
 
@@ -726,7 +724,7 @@ Partial Public Class Form1
         Dim SavedSCP() As Double = CType(SCP.Clone(), Double())
 
         Do
-            For x = 0 To 12
+            For x = 0 To NUM_LEVEL - 1
                 If TMSCurScanOnly.Checked Then x = PwrToLevel(chan, SCP(chan))
 
                 If x = 0 Then
@@ -752,7 +750,7 @@ Partial Public Class Form1
 
             If CCL(chan, 2) <= 0 Then Exit Do
             For chan = chan + 1 To NUM_CHAN - 1
-                If CCL(chan, 2) = is_arr Then Exit For
+                If CCL(chan, 2) = grp Then Exit For
             Next
         Loop While chan < NUM_CHAN
 

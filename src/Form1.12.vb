@@ -36,7 +36,7 @@ Partial Public Class Form1
             Dim level As Integer
             ' Levels 0 to 12 are sent, 13 per channel, as single-precision values in the invariant
             ' culture so the device always sees a point as the decimal separator.
-            For level = 0 To 12
+            For level = 0 To NUM_LEVEL - 1
                 Send("tsp&")
                 Receive(True, "Ok")
                 Dim wl As Integer
@@ -95,7 +95,7 @@ Partial Public Class Form1
         For chan = 0 To NUM_CHAN - 1
             If LIN(chan) <> 0 Then
                 Dim level As Integer
-                For level = 0 To 12
+                For level = 0 To NUM_LEVEL - 1
                     TBI.Text = "Saving CHAN " & chan + 1 & " LEVEL " & level
                     TBI.Update()
                     Dim cmd As String = "tsp"
@@ -156,7 +156,7 @@ Partial Public Class Form1
         sdataCopy = CType(sdata.Clone(), Double(,,))
         Do
             Dim level As Integer
-            For level = 0 To 12
+            For level = 0 To NUM_LEVEL - 1
                 ' With current-scan-only checked, only the level matching the present power is
                 ' zeroed, and the loop leaves after that one pass.
                 If TMSCurScanOnly.Checked Then
@@ -202,7 +202,7 @@ Partial Public Class Form1
         sdataCopy = CType(sdata.Clone(), Double(,,))
         Do
             Dim level As Integer
-            For level = 0 To 12
+            For level = 0 To NUM_LEVEL - 1
                 If TMSCurScanOnly.Checked Then
                     level = curLevel
                 End If
@@ -369,8 +369,8 @@ Go_Again:
 
 
         For i = 0 To NumSBCH - 1
-            ' The sweep stops at the first channel in order whose LIN exceeds 2000.
-            If LIN(SBCHOrder(i)) > 2000 Then
+            ' The sweep stops at the first channel in order that is a white LED.
+            If LIN(SBCHOrder(i)) > ITS_A_WHITE_LED Then
                 Exit For
             End If
             If WannaAbort(200, True) Then GoTo 1
@@ -440,9 +440,9 @@ Go_Again:
         Next
         Dim ileft As Integer = 0
         Dim dumarr(2) As Integer
-        ' Up to three channels with LIN above 2000 are collected into dumarr, in SBCHOrder order.
+        ' Up to three white LED channels are collected into dumarr, in SBCHOrder order.
         For i = 0 To NumSBCH - 1
-            If LIN(SBCHOrder(i)) > 2000 Then
+            If LIN(SBCHOrder(i)) > ITS_A_WHITE_LED Then
                 dumarr(ileft) = SBCHOrder(i)
                 ileft += 1
                 If ileft = 3 Then Exit For
@@ -739,7 +739,7 @@ Go_Again:
         Dim CRC As UInteger = &HFFFFFFFFUI
         For chan As Integer = 0 To NUM_CHAN - 1
             If CCL(chan, 0) = 0 Then Continue For
-            For level As Integer = 0 To 12
+            For level As Integer = 0 To NUM_LEVEL - 1
                 For wl As Integer = MinWL To MaxWL
                     For Each B As Byte In System.Text.Encoding.ASCII.GetBytes(Convert.ToSingle(sdata(chan, level, wl)).ToString(Globalization.CultureInfo.InvariantCulture) & vbCr)
                         CRC = CRC Xor B

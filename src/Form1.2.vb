@@ -11,7 +11,7 @@ Partial Public Class Form1
     Public Function RadToIrrad() As Double
         'Interpolate the radiance to irradiance factor by working distance and iris position
         Dim WorkDist As Integer = CInt(Val2(TBWorkDist.Text))
-        Dim IrisPos As Double = Val2(TBIrisPos.Text)
+        Dim Iris As Double = Val2(TBIrisPos.Text)
         Dim I As Short, J As Short
         Dim Frac As Double, IrisFrac As Double
         Dim Low As Double, High As Double
@@ -29,7 +29,6 @@ Partial Public Class Form1
             Return RadToIrradTable(RadToIrradTable.GetUpperBound(0)) * (RadToIrradDist(RadToIrradDist.GetUpperBound(0)) ^ 2 / WorkDist ^ 2)
         End If
 
-        Dim Iris As Double = IrisPos
         ' An iris position outside the table reads its first or last row.
         If Iris < RadToIrradIris(0) Then
             Iris = RadToIrradIris(0)
@@ -78,8 +77,8 @@ Partial Public Class Form1
         CMBIllum.Items.Clear()
         ' Names start at index 1 and run to the upper bound of CIEIllum's second dimension, so
         ' CIEIllumNames needs at least that many entries.
-        For iRow As Integer = 1 To CIEIllum.GetUpperBound(1)
-            CMBIllum.Items.Add(CIEIllumNames(iRow))
+        For iCol As Integer = 1 To CIEIllum.GetUpperBound(1)
+            CMBIllum.Items.Add(CIEIllumNames(iCol))
         Next
 
         ' All ones makes the illuminant flat until one is chosen.

@@ -177,7 +177,7 @@ Partial Public Class Form1
                             sdata(ch, l, 0) = -1
 
                             If SDFV = 0 Then
-                                For i As Integer = 0 To ITS_A_WHITE_LED : sdata(ch, l, i) = 0 : Next
+                                For i As Integer = 0 To 2000 : sdata(ch, l, i) = 0 : Next
                                 For i As Integer = MinWL To MaxWL : sdata(ch, l, i) = SDF.ReadSingle : Next
                             Else
                                 ' Version 1 record layout: UInt16 start wavelength, UInt16 count,
@@ -189,11 +189,11 @@ Partial Public Class Form1
                                     ' A bad record must abort rather than be skipped: the count is
                                     ' the only way to find the next record, so continuing would
                                     ' misread everything after it.
-                                    If StartWL < 200 Or StartWL > ITS_A_WHITE_LED Or StartWL + NumWLs - 1 > ITS_A_WHITE_LED Then
+                                    If StartWL < 200 Or StartWL > 2000 Or StartWL + NumWLs - 1 > 2000 Then
                                         MsgBox("Error in binary file")
                                         Exit Sub
                                     End If
-                                    For i As Integer = 0 To ITS_A_WHITE_LED : sdata(ch, l, i) = 0 : Next
+                                    For i As Integer = 0 To 2000 : sdata(ch, l, i) = 0 : Next
                                     For i As Integer = StartWL To StartWL + NumWLs - 1 : sdata(ch, l, i) = SDF.ReadSingle : Next
                                 End If
                             End If
@@ -241,9 +241,8 @@ Partial Public Class Form1
                     Sleep(50)
 
                     Try
-                        Dim ITS As String = Receive(True, "Ok")
                         ' Jumping out leaves the port open at the baud rate that answered.
-                        If ITS = "Ok" Then GoTo Connected
+                        If Receive(True, "Ok") = "Ok" Then GoTo Connected
 
                     Catch ex As Exception
 
@@ -256,8 +255,7 @@ Partial Public Class Form1
                     Sleep(50)
 
                     Try
-                        Dim ITS As String = Receive(True, "Ok")
-                        If ITS = "Ok" Then GoTo Connected
+                        If Receive(True, "Ok") = "Ok" Then GoTo Connected
 
                     Catch ex As Exception
 
@@ -682,19 +680,18 @@ Connected:
                                         For i As Integer = MinWL To MaxWL : sdata(ch, l, i) = SDF.ReadSingle : Next i
                                     Next
                                 Else
-                                    ' Version 1 files are read as 13 level records per active
-                                    ' channel. The writer emits NUM_LEVEL records when SCH is
-                                    ' nonzero, so the two must agree.
-                                    For l As Integer = 0 To 12
+                                    ' Version 1 files are read as NUM_LEVEL level records per active
+                                    ' channel, as the writer emits them when SCH is nonzero.
+                                    For l As Integer = 0 To NUM_LEVEL - 1
                                         sdata(ch, l, 0) = -1
                                         Dim StartWL As Integer = SDF.ReadUInt16
                                         Dim NumWLs As Integer = SDF.ReadUInt16
                                         If StartWL <> 0 Then
-                                            If StartWL < 200 Or StartWL > ITS_A_WHITE_LED Or NumWLs > 1801 Then
+                                            If StartWL < 200 Or StartWL > 2000 Or NumWLs > 1801 Then
                                                 MsgBox("Error reading SpectralData.bin file at channel " & ch + 1 & ", level " & l & vbNewLine & "Start WL = " & StartWL & vbNewLine & "   Count = " & NumWLs)
                                                 TBI.Text = "" : GoTo Fini
                                             End If
-                                            For i As Integer = 0 To ITS_A_WHITE_LED : sdata(ch, l, i) = 0 : Next
+                                            For i As Integer = 0 To 2000 : sdata(ch, l, i) = 0 : Next
                                             For i As Integer = StartWL To StartWL + NumWLs - 1 : sdata(ch, l, i) = SDF.ReadSingle : Next
                                         End If
                                     Next
@@ -784,7 +781,7 @@ NextChannel:
 
                                     If SWL Then
                                         Dim i As Integer
-                                        For i = 0 To ITS_A_WHITE_LED : sdata(ch, l, i) = 0 : Next
+                                        For i = 0 To 2000 : sdata(ch, l, i) = 0 : Next
                                         For i = SWL To SWL + NB - 2
                                             sdata(ch, l, i) = Val(SP.ReadTo(","))
                                         Next
@@ -912,8 +909,8 @@ SDLoaded:
                 ' this loop.
                 For ch As Integer = 0 To NUM_CHAN - 1
                     CCL(ch, 0) = CCL2(ch, 0) : CCL(ch, 1) = CCL2(ch, 1) : CCL(ch, 2) = CCL2(ch, 2)
-                    For l As Integer = 0 To 12
-                        For i As Integer = 0 To ITS_A_WHITE_LED : sdata(ch, l, i) = sdata2(ch, l, i) : Next
+                    For l As Integer = 0 To NUM_LEVEL - 1
+                        For i As Integer = 0 To 2000 : sdata(ch, l, i) = sdata2(ch, l, i) : Next
                     Next
                 Next
                 NUM_CHAN = ChLimit
@@ -995,8 +992,6 @@ SDLoaded:
 
                     If File.Exists(SpecFileName) Then 'Read binary file if available
 
-                        Dim x As FileInfo = My.Computer.FileSystem.GetFileInfo(SpecFileName)
-
                         Using SDF As BinaryReader = New BinaryReader(File.Open(SpecFileName, FileMode.Open))
 
                             'Read version of this file
@@ -1028,17 +1023,14 @@ SDLoaded:
                             End If
 
                             Dim TmpCCL(PHY_CHAN - 1, 2) As Integer
-                            ' Reads 64 CCL entries, while the writer stores PHY_CHAN entries per
-                            ' unit. The two counts must be equal or every later record is read
-                            ' from the wrong offset.
-                            For ch As Integer = 0 To 63 'Read CCL array
+                            For ch As Integer = 0 To PHY_CHAN - 1 'Read CCL array
                                 TmpCCL(ch, 0) = SDF.ReadInt32
                                 TmpCCL(ch, 1) = SDF.ReadInt32
                                 TmpCCL(ch, 2) = SDF.ReadInt32
                             Next
 
                             'Look for a CCL change
-                            For ch As Integer = 0 To 63
+                            For ch As Integer = 0 To PHY_CHAN - 1
                                 If TmpCCL(ch, 0) <> CCL(ch + ChBase, 0) Or TmpCCL(ch, 1) <> CCL(ch + ChBase, 1) Or TmpCCL(ch, 2) <> CCL(ch + ChBase, 2) Then
                                     MsgBox("WARNING - CCL data mismatch between spectral data file and RS-7.", vbOKOnly, Title:="CCL File Data <-> RS-7 CCL List Mismatch")
                                     For ch2 As Integer = 0 To PHY_CHAN - 1
@@ -1060,16 +1052,16 @@ SDLoaded:
                                         For i As Integer = MinWL To MaxWL : sdata(ch, l, i) = SDF.ReadSingle : Next i
                                     Next
                                 Else
-                                    For l As Integer = 0 To 12
+                                    For l As Integer = 0 To NUM_LEVEL - 1
                                         sdata(ch, l, 0) = -1
                                         Dim StartWL As Integer = SDF.ReadUInt16
                                         Dim NumWLs As Integer = SDF.ReadUInt16
                                         If StartWL <> 0 Then
-                                            If StartWL < 200 Or StartWL > ITS_A_WHITE_LED Or NumWLs > 1801 Then
+                                            If StartWL < 200 Or StartWL > 2000 Or NumWLs > 1801 Then
                                                 MsgBox("Error reading SpectralData.bin file at channel " & ch + 1 & ", level " & l & vbNewLine & "Start WL = " & StartWL & vbNewLine & "   Count = " & NumWLs)
                                                 TBI.Text = "" : GoTo Fini
                                             End If
-                                            For i As Integer = 0 To ITS_A_WHITE_LED : sdata(ch, l, i) = 0 : Next
+                                            For i As Integer = 0 To 2000 : sdata(ch, l, i) = 0 : Next
                                             For i As Integer = StartWL To StartWL + NumWLs - 1 : sdata(ch, l, i) = SDF.ReadSingle : Next
                                         End If
                                     Next
@@ -1132,7 +1124,7 @@ NextChannel3:
                                     If SWL Then
                                         SP.ReadTo("\") ' Data starts with a line feed character and Val() can't handle that
                                         Dim i As Integer
-                                        For i = 0 To ITS_A_WHITE_LED : sdata(ch, l, i) = 0 : Next
+                                        For i = 0 To 2000 : sdata(ch, l, i) = 0 : Next
                                         For i = SWL To SWL + NB - 2
                                             sdata(ch, l, i) = Val(SP.ReadTo(","))
                                         Next
@@ -1210,7 +1202,7 @@ SDLoaded2:
             For ch As Integer = PHY_CHAN To NUM_CHAN - 1
                 ' Offsets nonzero CCL(ch, 2) by the unit index times 64. For example, channel
                 ' index 70 adds 64 and index 130 adds 128. A value of 0 is left untouched.
-                If CCL(ch, 2) Then CCL(ch, 2) = CCL(ch, 2) + Truncate(ch / 64) * 64 'Add 64 to CCL if 2nd or subsequent RS-7 unit found
+                If CCL(ch, 2) Then CCL(ch, 2) = CCL(ch, 2) + Truncate(ch / PHY_CHAN) * PHY_CHAN 'Add 64 to CCL if 2nd or subsequent RS-7 unit found
             Next
 
             ItsASWIRUnit = False

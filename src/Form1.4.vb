@@ -242,39 +242,39 @@ Partial Public Class Form1
         Else
             TriStim = TriStim10Degree
         End If
-        Dim ch As Integer, RefAng As Integer, WL As Integer, N As Double
+        Dim ch As Integer, Level As Integer, WL As Integer, N As Double
         For ch = 0 To NUM_CHAN - 1 ' Loop for all Channels
             If SBCH(ch) IsNot Nothing Then
-                For RefAng = 0 To 12  ' Loop for all Reference Angles
-                    CHXYZ(ch, RefAng, 0) = 0.0 : CHXYZ(ch, RefAng, 1) = 0.0 : CHXYZ(ch, RefAng, 2) = 0.0
-                    For WL = 360 To 830  ' Only NIST supports 360-380, do to limitations of the MSA viewing booth.
-                        ' There are 13 reference angles: 0 maps to 1.0, 1 to 10 map to 10 to 100,
+                For Level = 0 To NUM_LEVEL - 1  ' Loop for all power levels
+                    CHXYZ(ch, Level, 0) = 0.0 : CHXYZ(ch, Level, 1) = 0.0 : CHXYZ(ch, Level, 2) = 0.0
+                    For WL = WLL To WLH  ' Only NIST supports 360-380, do to limitations of the MSA viewing booth.
+                        ' There are 13 levels: 0 maps to 1.0, 1 to 10 map to 10 to 100,
                         ' 11 maps to 0.01, and 12 maps to 0.1.
-                        If RefAng = 0 Then
+                        If Level = 0 Then
                             N = InterpSDP(ch, 1.0, WL, False)
-                        ElseIf RefAng <= 10 Then
-                            N = InterpSDP(ch, RefAng * 10, WL, False)
-                        ElseIf RefAng = 11 Then
+                        ElseIf Level <= 10 Then
+                            N = InterpSDP(ch, Level * 10, WL, False)
+                        ElseIf Level = 11 Then
                             N = InterpSDP(ch, 0.01, WL, False)
                         Else
                             N = InterpSDP(ch, 0.1, WL, False)
                         End If
                         ' TriStim rows start at 360 nm, so each table needs 471 rows for 360 to
                         ' 830.
-                        CHXYZ(ch, RefAng, 0) += TriStim(WL - 360, 0) * N
-                        CHXYZ(ch, RefAng, 1) += TriStim(WL - 360, 1) * N
-                        CHXYZ(ch, RefAng, 2) += TriStim(WL - 360, 2) * N
+                        CHXYZ(ch, Level, 0) += TriStim(WL - WLL, 0) * N
+                        CHXYZ(ch, Level, 1) += TriStim(WL - WLL, 1) * N
+                        CHXYZ(ch, Level, 2) += TriStim(WL - WLL, 2) * N
                     Next
                     ' The same factor scales X, Y and Z, so chromaticity ratios do not depend on
                     ' it.
-                    CHXYZ(ch, RefAng, 0) *= 6.83
-                    CHXYZ(ch, RefAng, 1) *= 6.83
-                    CHXYZ(ch, RefAng, 2) *= 6.83
+                    CHXYZ(ch, Level, 0) *= Flum
+                    CHXYZ(ch, Level, 1) *= Flum
+                    CHXYZ(ch, Level, 2) *= Flum
                 Next
             Else
                 ' Channels without a slider get zero XYZ, so they add nothing to any mix.
-                For RefAng = 0 To 12  ' Loop for all Reference Angles
-                    CHXYZ(ch, RefAng, 0) = 0.0 : CHXYZ(ch, RefAng, 1) = 0.0 : CHXYZ(ch, RefAng, 2) = 0.0
+                For Level = 0 To NUM_LEVEL - 1  ' Loop for all power levels
+                    CHXYZ(ch, Level, 0) = 0.0 : CHXYZ(ch, Level, 1) = 0.0 : CHXYZ(ch, Level, 2) = 0.0
                 Next
             End If
         Next
@@ -410,7 +410,7 @@ Partial Public Class Form1
             End If
         Next
         ' Getting output onto screen
-        Dim X As Double = CDbl(Chart1.Width / NumSBCH)
+        Dim X As Double = Chart1.Width / NumSBCH
         Dim Y As Integer = Me.ClientSize.Height - (Chart1.Location.Y + Chart1.Height) - 2
         Dim Tnext As Double = Chart1.Left
         Dim C(2) As Integer

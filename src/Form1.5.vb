@@ -10,7 +10,7 @@ Partial Public Class Form1
             Exit Sub
         End Try
 
-        Dim LastGoodWL As Integer = -1, LastGoodLambda As Double = -1
+        Dim RunStartLine As Integer = -1, LastGoodLambda As Double = -1
         For Pos = 0 To CSVData.GetUpperBound(0)
             ' FormatCSVLine takes the array element ByRef, so the normalised text is written back
             ' into CSVData and the second pass below reads it without reformatting.
@@ -21,19 +21,19 @@ Partial Public Class Form1
             ' alone.
             If Val(CSVData(Pos)) < MinWL Then Continue For
             If LastGoodLambda = -1 Then  'First Data Point
-                LastGoodLambda = Val(CSVData(Pos)) : LastGoodWL = Pos : Continue For
+                LastGoodLambda = Val(CSVData(Pos)) : RunStartLine = Pos : Continue For
             End If
             If Val(CSVData(Pos)) > LastGoodLambda Then
             Else
                 ' A wavelength that is not higher than the previous one restarts the run here.
                 ' Only the last ascending run in the file is imported, so a file with a second
                 ' sorted block or a descending section keeps just its final rising part.
-                LastGoodWL = Pos ' Sorted Data (descending Lambda) Encountered.  
+                RunStartLine = Pos ' Sorted Data (descending Lambda) Encountered.  
             End If
             LastGoodLambda = Val(CSVData(Pos))
         Next
 
-        If LastGoodWL = -1 Then
+        If RunStartLine = -1 Then
             MsgBox("I could not find any .CSV spectral data points.", 0, "Error Loading .CSV File")
             Exit Sub
         End If
@@ -46,7 +46,7 @@ Partial Public Class Form1
 
         Try
             Dim lastLambda As Double = -1, lastVal As Double
-            For Pos = LastGoodWL To CSVData.GetUpperBound(0)
+            For Pos = RunStartLine To CSVData.GetUpperBound(0)
                 If Len(CSVData(Pos)) = 0 Then Continue For
                 If InStr(CSVData(Pos), ",") = 0 Then Continue For
                 If Val(CSVData(Pos)) < MinWL Then Continue For
@@ -129,8 +129,7 @@ Partial Public Class Form1
     Public Function QReceive(Optional ByVal List As Boolean = False, Optional ByVal SimReturn As String = "Ok") As String
         If Sim Then Return SimReturn
         If Not List Then SP.ReadTo(vbCrLf)
-        Dim RV As String = SP.ReadTo(vbCrLf)
-        Return RV
+        Return SP.ReadTo(vbCrLf)
     End Function
     Public Sub ReceiveOK()
         If Sim Then Exit Sub
@@ -148,13 +147,13 @@ Partial Public Class Form1
         NominalPhoto = 0
         XYZ(0) = 0 : XYZ(1) = 0 : XYZ(2) = 0
         ' The colour tables are indexed from 360, so row 0 is 360 and row 470 is 830.
-        For I As Integer = 360 To 830
-            NominalPhoto += Spectrum(I) * TriStim2Degree(I - 360, 1)
-            XYZ(0) += Spectrum(I) * TriStim(I - 360, 0)
-            XYZ(1) += Spectrum(I) * TriStim(I - 360, 1)
-            XYZ(2) += Spectrum(I) * TriStim(I - 360, 2)
+        For I As Integer = WLL To WLH
+            NominalPhoto += Spectrum(I) * TriStim2Degree(I - WLL, 1)
+            XYZ(0) += Spectrum(I) * TriStim(I - WLL, 0)
+            XYZ(1) += Spectrum(I) * TriStim(I - WLL, 1)
+            XYZ(2) += Spectrum(I) * TriStim(I - WLL, 2)
         Next I
-        NominalPhoto *= 6.83 : XYZ(0) *= 6.83 : XYZ(1) *= 6.83 : XYZ(2) *= 6.83
+        NominalPhoto *= Flum : XYZ(0) *= Flum : XYZ(1) *= Flum : XYZ(2) *= Flum
         If CTY = "F" Then  'Convert to fc / ftL
             NominalPhoto /= 10000 : XYZ(0) /= 10000 : XYZ(1) /= 10000 : XYZ(2) /= 10000
         End If
@@ -246,13 +245,13 @@ SkipTBWavelength:
             TBTargR.Text = TBTargR_V.ToString("#####0.00")
             TBTargP_V = 0
             TargXYZ(0) = 0 : TargXYZ(1) = 0 : TargXYZ(2) = 0
-            For I As Integer = 360 To 830
-                TBTargP_V += TSP(I) * TriStim2Degree(I - 360, 1)
-                TargXYZ(0) += TSP(I) * TriStim(I - 360, 0)
-                TargXYZ(1) += TSP(I) * TriStim(I - 360, 1)
-                TargXYZ(2) += TSP(I) * TriStim(I - 360, 2)
+            For I As Integer = WLL To WLH
+                TBTargP_V += TSP(I) * TriStim2Degree(I - WLL, 1)
+                TargXYZ(0) += TSP(I) * TriStim(I - WLL, 0)
+                TargXYZ(1) += TSP(I) * TriStim(I - WLL, 1)
+                TargXYZ(2) += TSP(I) * TriStim(I - WLL, 2)
             Next I
-            TBTargP_V *= 6.83 : TargXYZ(0) *= 6.83 : TargXYZ(1) *= 6.83 : TargXYZ(2) *= 6.83
+            TBTargP_V *= Flum : TargXYZ(0) *= Flum : TargXYZ(1) *= Flum : TargXYZ(2) *= Flum
             If CTY = "F" Then  'Convert to fc / ftL
                 TBTargP_V /= 10000 : TargXYZ(0) /= 10000 : TargXYZ(1) /= 10000 : TargXYZ(2) /= 10000
             End If
@@ -310,8 +309,7 @@ SkipTBWavelength:
             ' channels without a scrollbar leave SCP at 0.
             Dim StChan As Integer = Val(S) - 1
             If SBCH(StChan) Is Nothing Then GoTo SkipSCPParse
-            Dim CP As Double = Val(S.Substring(S.IndexOf(",") + 1))
-            SCP(StChan) = CP
+            SCP(StChan) = Val(S.Substring(S.IndexOf(",") + 1))
 SkipSCPParse:
         Loop
         ' The loop variable is the form-level UN that sSend and sReceive use, so after the loop UN
@@ -326,8 +324,7 @@ SkipSCPParse:
                 ' index 4 + 2 * PHY_CHAN.
                 Dim StChan As Integer = Val(S) - 1 + (UN - 1) * PHY_CHAN
                 If SBCH(StChan) Is Nothing Then GoTo SkipSlaveSCPParse
-                Dim CP As Double = Val(S.Substring(S.IndexOf(",") + 1))
-                SCP(StChan) = CP
+                SCP(StChan) = Val(S.Substring(S.IndexOf(",") + 1))
 SkipSlaveSCPParse:
             Loop
         Next UN
@@ -352,7 +349,7 @@ MakeSCHValid:
         Next UN
         If Not PreMakeItSo("UNI 2", True, 1, 500) Then Return False
         PacketSCP = "SCP 0 0"
-        For I As Integer = 0 To 63
+        For I As Integer = 0 To PHY_CHAN - 1
             If SCP(I) <> 0 And SBCH(I) IsNot Nothing Then _
                 PacketSCP &= " " & (I + 1) & " " & CSng(SCP(I)).ToString(System.Globalization.CultureInfo.InvariantCulture)
         Next I

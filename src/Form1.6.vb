@@ -29,12 +29,10 @@ Partial Public Class Form1
         Next
 
         'Create the new spectrum
-        Dim LTotal As Double
         For J As Integer = MinWL To MaxWL
             ' This is the raw calibrated value for this channel alone, without grouping,
             ' LCalOverrideScale or ATFCoef.
-            LTotal = InterpSDP2(Chan, SCP(Chan), J)
-            Spectrum(J) += LTotal
+            Spectrum(J) += InterpSDP2(Chan, SCP(Chan), J)
         Next
 
         ' Spectrum is indexed by nm, so the plot range must lie within its bounds. Only
@@ -108,7 +106,7 @@ Partial Public Class Form1
         ' Example: 35% gives ptr 3 and a fraction of 0.5, halfway between sets 3 and 4. Below 10%
         ' ptr is 0, and the branch below picks the sets and the fraction.
         Dim ptr% = CType((Truncate(pwr * 10)), Integer)       'ptr is essentially our floor
-        Dim OneMinusT As Double = pwr * 10 - ptr                     'Fraction used to interp between the floor and the next set
+        Dim Frac As Double = pwr * 10 - ptr                     'Fraction used to interp between the floor and the next set
 
         If ptr = 0 Then
             'We're interping between pwr 0 and the low level sets (11, 12, 0)
@@ -128,22 +126,22 @@ Partial Public Class Form1
                 ' The final line then interpolates from set 11 to set 12; 0.055% gives a fraction
                 ' of 0.5.
                 ptr = 11
-                OneMinusT = (pwr - 0.0001) / 0.0009
+                Frac = (pwr - 0.0001) / 0.0009
             Else
                 If pwr <= 0.01 Then
                     If sdata(chan0, 12, 0) = -1 Then InterpSDP2 = sdata(chan0, 0, wl) * pwr * 100 : Exit Function
                     ' Sets 12 and 0 are interpolated here; 0.55% gives (0.0055 - 0.001) / 0.009 =
                     ' 0.5.
-                    OneMinusT = (pwr - 0.001) / 0.009
-                    InterpSDP2 = sdata(chan0, 12, wl) + (sdata(chan0, 0, wl) - sdata(chan0, 12, wl)) * OneMinusT
+                    Frac = (pwr - 0.001) / 0.009
+                    InterpSDP2 = sdata(chan0, 12, wl) + (sdata(chan0, 0, wl) - sdata(chan0, 12, wl)) * Frac
                     Exit Function
-                Else : OneMinusT = (pwr - 0.01) / 0.09
+                Else : Frac = (pwr - 0.01) / 0.09
                 End If
             End If
         End If
 
         ' ptr is 0..9 or 11 here, so ptr + 1 never reads past set 12.
-        InterpSDP2 = sdata(chan0, ptr, wl) + (sdata(chan0, (ptr + 1), wl) - sdata(chan0, ptr, wl)) * OneMinusT
+        InterpSDP2 = sdata(chan0, ptr, wl) + (sdata(chan0, (ptr + 1), wl) - sdata(chan0, ptr, wl)) * Frac
 
     End Function
 
@@ -252,8 +250,8 @@ Partial Public Class Form1
 
         For i As Integer = MinWL To MaxWL
             ' BaseTSP is indexed by whole nanometres; 555 nm becomes 5.55E-7 m.
-            Dim WL As Double = CType((i / (10 ^ 9)), Double)  'here we divide because WL is in nm, 10 ^ 9 [nm/m]
-            BaseTSP(i) = (2 * h * (c ^ 2) / (WL ^ 5)) * (1 / (Exp((h * c) / (WL * k * CType(CCT, Double))) - 1))
+            Dim WL As Double = i / (10 ^ 9)  'here we divide because WL is in nm, 10 ^ 9 [nm/m]
+            BaseTSP(i) = (2 * h * (c ^ 2) / (WL ^ 5)) * (1 / (Exp((h * c) / (WL * k * CCT)) - 1))
         Next
 
         ' Entries outside MinWL..MaxWL were zeroed, so the peak used is the highest value inside
@@ -368,8 +366,6 @@ Partial Public Class Form1
         Dim Delta As Double = V - minV
         Dim H, S As Double
 
-        Dim L As Double = V
-
         If Delta = 0.0 Then
             'Gray, so H is undefined
             H = 0.0
@@ -395,7 +391,7 @@ Partial Public Class Form1
 
         RGB(0) = H
         RGB(1) = S
-        RGB(2) = L
+        RGB(2) = V
     End Sub
 
 
@@ -457,13 +453,13 @@ Partial Public Class Form1
         End If
         If B < HSVMinv Then HSVMinv = B
 
-        Dim HSVDelta As Byte = CType((HSVMaxv - HSVMinv), Byte)
+        Dim HSVDelta As Byte = HSVMaxv - HSVMinv
         V = HSVMaxv
 
         If HSVMaxv = 0 Then
             S = 0
         Else
-            S = CType((CType(HSVDelta, Double) / CType(HSVMaxv, Double)) * 255.0, Byte)
+            S = CType(HSVDelta / HSVMaxv * 255.0, Byte)
         End If
 
         If HSVDelta = 0 Then
@@ -506,10 +502,10 @@ Partial Public Class Form1
             Else
                 Dim m1, m2, dt As Byte
                 m2 = V
-                m1 = CType(CType(S, Double) / 255.0 * CType(m2, Double), Byte)
+                m1 = CType(S / 255.0 * m2, Byte)
                 ' dt is the smallest component, V * (1 - S / 255); V 200 and S 128 give m1 100 and
                 ' dt 100.
-                dt = CType(m2 - m1, Byte)
+                dt = m2 - m1
 
                 Dim f As Single                                         'Fraction within the current hue sector
 
@@ -551,9 +547,9 @@ Partial Public Class Form1
 
                 ' Maps each pure-hue component from 0..m2 onto dt..m2; with dt 100, 0 becomes 100
                 ' and 200 stays 200.
-                R = CType(CType(R, Double) / CType(m2, Double) * (m2 - dt) + dt, Byte)
-                G = CType(CType(G, Double) / CType(m2, Double) * (m2 - dt) + dt, Byte)
-                B = CType(CType(B, Double) / CType(m2, Double) * (m2 - dt) + dt, Byte)
+                R = CType(R / m2 * (m2 - dt) + dt, Byte)
+                G = CType(G / m2 * (m2 - dt) + dt, Byte)
+                B = CType(B / m2 * (m2 - dt) + dt, Byte)
             End If
         End If
     End Sub
@@ -563,21 +559,20 @@ Partial Public Class Form1
     'Wavelengths above ITS_A_WHITE_LED are treated as a CCT
     '*************************************************************************************************************************
     Function PeakToRGB(ByVal wavelength As Integer, Optional ByVal nomWL As Integer = 0) As Integer()
-        Dim HSV(2) As Double
+        Dim Clr(2) As Double
         Dim RGB(2) As Integer
         Dim MaxRGB As Integer
 
         ' Either value above ITS_A_WHITE_LED selects this branch. The temperature used is
         ' wavelength when that is one, else the nominal CCT.
         If wavelength > ITS_A_WHITE_LED Or nomWL > ITS_A_WHITE_LED Then
-            Dim xy(1) As Double
-            xy = CCTtoxy(If(wavelength > ITS_A_WHITE_LED, wavelength, nomWL))
-            HSV(1) = 100
-            xy_to_XYZ(xy, HSV)
-            XYZtoRGB(HSV)
-            RGB(0) = CInt(HSV(0))
-            RGB(1) = CInt(HSV(1))
-            RGB(2) = CInt(HSV(2))
+            Dim xy() As Double = CCTtoxy(If(wavelength > ITS_A_WHITE_LED, wavelength, nomWL))
+            Clr(1) = 100
+            xy_to_XYZ(xy, Clr)
+            XYZtoRGB(Clr)
+            RGB(0) = CInt(Clr(0))
+            RGB(1) = CInt(Clr(1))
+            RGB(2) = CInt(Clr(2))
             Dim SF As Double = 255 / (RGB.Max)
             RGB(0) *= SF
             RGB(1) *= SF
@@ -586,42 +581,42 @@ Partial Public Class Form1
 
             Exit Function
         Else
-            ' Here HSV holds R, G, B fractions 0..1, not hue values; 470 nm gives (0, 0.6, 1).
+            ' Here Clr holds R, G, B fractions 0..1; 470 nm gives (0, 0.6, 1).
             Select Case wavelength
                 Case Is < 380
-                    HSV(0) = (wavelength * 3 - 760) / 380
-                    HSV(1) = 0
-                    HSV(2) = HSV(0)
+                    Clr(0) = (wavelength * 3 - 760) / 380
+                    Clr(1) = 0
+                    Clr(2) = Clr(0)
                 Case 380 To 439
-                    HSV(0) = (440 - wavelength) / (440 - 380)
-                    HSV(1) = 0
-                    HSV(2) = 1
+                    Clr(0) = (440 - wavelength) / (440 - 380)
+                    Clr(1) = 0
+                    Clr(2) = 1
                 Case 440 To 489
-                    HSV(0) = 0
-                    HSV(1) = (wavelength - 440) / (490 - 440)
-                    HSV(2) = 1
+                    Clr(0) = 0
+                    Clr(1) = (wavelength - 440) / (490 - 440)
+                    Clr(2) = 1
                 Case 490 To 509
-                    HSV(0) = 0
-                    HSV(1) = 1
-                    HSV(2) = ((510 - wavelength) / (510 - 490)) ^ 0.5
+                    Clr(0) = 0
+                    Clr(1) = 1
+                    Clr(2) = ((510 - wavelength) / (510 - 490)) ^ 0.5
                 Case 510 To 579
-                    HSV(0) = (wavelength - 510) / (580 - 510)
-                    HSV(1) = 1
-                    HSV(2) = 0
+                    Clr(0) = (wavelength - 510) / (580 - 510)
+                    Clr(1) = 1
+                    Clr(2) = 0
                 Case 580 To 644
-                    HSV(0) = 1
-                    HSV(1) = (645 - wavelength) / (645 - 580)
-                    HSV(2) = 0
+                    Clr(0) = 1
+                    Clr(1) = (645 - wavelength) / (645 - 580)
+                    Clr(2) = 0
                 Case Is >= 645
-                    HSV(0) = 645.0 / (3 * wavelength - 1290)
-                    HSV(1) = 0
-                    HSV(2) = 0
+                    Clr(0) = 645.0 / (3 * wavelength - 1290)
+                    Clr(1) = 0
+                    Clr(2) = 0
             End Select
 
             ' The 0.9 exponent lifts partial components; 0.6 becomes about 161 rather than 153.
-            RGB(0) = CType(255.0 * HSV(0) ^ 0.9, Integer)
-            RGB(1) = CType(255.0 * HSV(1) ^ 0.9, Integer)
-            RGB(2) = CType(255.0 * HSV(2) ^ 0.9, Integer)
+            RGB(0) = CType(255.0 * Clr(0) ^ 0.9, Integer)
+            RGB(1) = CType(255.0 * Clr(1) ^ 0.9, Integer)
+            RGB(2) = CType(255.0 * Clr(2) ^ 0.9, Integer)
         End If
 
         'Scale the result down if > 255
@@ -654,7 +649,7 @@ Partial Public Class Form1
 
         ' The bar is inverted, so value 0 is full scale. With a maximum of 1000, value 250 gives
         ' 75% of SBCHRelMax or of SLM. Both modes are then limited to 0..SLM.
-        If RBRel.Checked Then SCPRequest = SBCHRelMax * (SBCHMaximum - SB.Value) / SBCHMaximum Else SCPRequest = (CType((SBCHMaximum - SB.Value), Double) / CType(SBCHMaximum, Double)) * SLM
+        If RBRel.Checked Then SCPRequest = SBCHRelMax * (SBCHMaximum - SB.Value) / SBCHMaximum Else SCPRequest = (SBCHMaximum - SB.Value) / SBCHMaximum * SLM
 
         If SCPRequest > SLM Then SCPRequest = SLM
         If SCPRequest < 0.0 Then SCPRequest = 0.0
@@ -689,7 +684,7 @@ Partial Public Class Form1
         CMBPreset.Text = "Select A Preset"
         Dim SBLevelRequest As Double
 
-        SBLevelRequest = (CType((SBLevelMaximum - SBLevel.Value), Double) / CType(SBLevelMaximum, Double)) * SLM
+        SBLevelRequest = (SBLevelMaximum - SBLevel.Value) / SBLevelMaximum * SLM
 
         If SBLevelRequest > SLM Then SBLevelRequest = SLM
         If SBLevelRequest < 0.0 Then SBLevelRequest = 0.0

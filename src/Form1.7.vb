@@ -117,8 +117,7 @@ endp:
             ' lowers the minimum to 1.
             If Not SBCH(i) Is Nothing And PwrList(i) >= MP Then
                 For n As Integer = MinWL To MaxWL
-                    Dim SDPn As Double = InterpSDP(i, PwrList(i), n, False)
-                    Spec(n) += SDPn
+                    Spec(n) += InterpSDP(i, PwrList(i), n, False)
                 Next
             End If
         Next
@@ -129,14 +128,13 @@ endp:
         Dim Lum As Double = 0
         ' Row 0 of TriStim2Degree is 360 nm and column 1 holds the Y weighting. Spectrum must
         ' reach index 830.
-        For i = 360 To 830
-            Lum += TriStim2Degree(i - 360, 1) * Spectrum(i)
+        For i = WLL To WLH
+            Lum += TriStim2Degree(i - WLL, 1) * Spectrum(i)
         Next
         If CTY <> "F" Then
-            ' 6.83 is 683 lm/W divided by 100.
-            Return Lum * 6.83
+            Return Lum * Flum
         Else
-            Return Lum * 6.83 / 10000
+            Return Lum * Flum / 10000
         End If
     End Function
 
@@ -350,7 +348,7 @@ endp:
         'Aside from the unit number (if applicable), the board always sends back the same command (5,2,NOC;)
         TBI.Text &= " " & CommandString
         Try
-            Send(CommandString) 'Sends NonUnitCommandString; Star2 will append if necessary
+            Send(CommandString)
             CommandString = Receive(False, SimResponse)
             BlinkTBI(CommandString, False)
             ' A reply containing "?" yields -1, the same as an exception, so a real value of -1

@@ -46,9 +46,7 @@ Partial Public Class Form1
             ' listed range stay 0.
             BaseTSP(ColorChecker(x, 0)) = ColorChecker(x, ChartColumn)
             If x = 0 Then Continue For
-            Dim y As Double = ColorChecker(x - 1, 0) + 1
-            Dim z As Double
-            For z = y To ColorChecker(x, 0) - 1 Step 1
+            For z As Double = ColorChecker(x - 1, 0) + 1 To ColorChecker(x, 0) - 1 Step 1
                 ' Linear interpolation between listed points, e.g. 20 at 400 and 30 at 410 gives
                 ' 25 at 405.
                 BaseTSP(z) = ColorChecker(x - 1, ChartColumn) + (ColorChecker(x, ChartColumn) - ColorChecker(x - 1, ChartColumn)) * ((z - ColorChecker(x - 1, 0)) / (ColorChecker(x, 0) - ColorChecker(x - 1, 0)))
@@ -244,20 +242,20 @@ Partial Public Class Form1
     End Function
     ''' <summary>
     ''' Solves for multipliers on each selected channel's spectrum, sampled at its current power, so
-    ''' that their sum matches TSP over the fit window. The same MaxPwr test must pick channels in
+    ''' that their sum matches TSP over the fit window. The same MP test must pick channels in
     ''' all three loops or the columns and the multipliers will not line up.
     ''' </summary>
     Public Function fit(Optional AllowWimpy As Boolean = False) As Integer
         ' Inclusive count, e.g. a 400 to 700 window gives 301 rows.
         Dim I As Double = NUDEndWL.Value - NUDStartWL.Value + 1
-        Dim MaxPwr As Double
+        Dim MP As Double
 
 
         Dim m As Integer, n As Integer
         n = 0
-        If AllowWimpy Then MaxPwr = 1 Else MaxPwr = MinPwr
+        If AllowWimpy Then MP = 1 Else MP = MinPwr
         For j As Integer = 0 To NUM_CHAN - 1 Step 1
-            If LSQ_pwr(j) >= MaxPwr Then
+            If LSQ_pwr(j) >= MP Then
                 n += 1
             End If
         Next
@@ -270,7 +268,7 @@ Partial Public Class Form1
         'fill out the sdp vector
         m = 0
         For j As Integer = 0 To NUM_CHAN - 1 Step 1
-            If LSQ_pwr(j) >= MaxPwr Then
+            If LSQ_pwr(j) >= MP Then
                 For k As Double = 0 To I - 1 Step 1
                     nnips(I * m + k) = InterpSDP(j, LSQ_pwr(j), NUDStartWL.Value + k, False)
                 Next
@@ -290,7 +288,7 @@ Partial Public Class Form1
         End If
         m = 0
         For j As Integer = 0 To NUM_CHAN - 1 Step 1
-            If LSQ_pwr(j) >= MaxPwr Then
+            If LSQ_pwr(j) >= MP Then
                 LSQ_pwr(j) *= nnptr(m)
                 m += 1
             End If
@@ -362,8 +360,7 @@ label20:
         Dim xr, d, yr As Double
         If Math.Abs(a) > Math.Abs(b) Then
             xr = b / a
-            d = xr
-            yr = Math.Sqrt(d ^ 2.0 + 1.0)
+            yr = Math.Sqrt(xr ^ 2.0 + 1.0)
             d = 1.0 / yr
             If a >= 0.0 Then
                 cterm = Math.Abs(d)
@@ -374,8 +371,7 @@ label20:
             sig(sigbase) = Math.Abs(a) * yr
         ElseIf b <> 0.0 Then
             xr = a / b
-            d = xr
-            yr = Math.Sqrt(d ^ 2.0 + 1.0)
+            yr = Math.Sqrt(xr ^ 2.0 + 1.0)
             d = 1.0 / yr
             If b >= 0.0 Then
                 sterm = Math.Abs(d)
@@ -448,8 +444,7 @@ label20:
                 unorm = 0
                 If nsetp <> 0 Then
                     For l = 0 To nsetp - 1 Step 1
-                        temp = a(j * m + l)
-                        unorm += temp ^ 2
+                        unorm += a(j * m + l) ^ 2
                     Next l
                 End If
                 unorm = Math.Sqrt(unorm)
@@ -648,7 +643,7 @@ label20:
             Dim targscalarY As Double = targXYZ(1) / RzXYZ(1)
             Dim targscalarZ As Double = targXYZ(2) / RzXYZ(2)
             For m As Integer = 0 To NUM_CHAN - 1 Step 1
-                If Not (SBCH(m) Is Nothing) And pwr(m) > 0 And (LIN(m) > ITS_A_WHITE_LED Or LIN(m) >= 360 And LIN(m) <= 830) Then
+                If Not (SBCH(m) Is Nothing) And pwr(m) > 0 And (LIN(m) > ITS_A_WHITE_LED Or LIN(m) >= WLL And LIN(m) <= WLH) Then
                     CHXYZinterp(m, pwr(m), RzXYZ)
                     ' Channels below 380 nm are adjusted only while Z is above target, and those
                     ' above 700 nm only while X is above target.

@@ -362,7 +362,7 @@ Partial Public Class Form1
                     Dim Thing = Val(QReceive(False, "Ok"))
                     ' Setting Text drops the selection, so a box that was fully selected is
                     ' selected again after the update.
-                    Dim warning As Boolean = ((TBR.Focused) And (TBR.SelectionLength = TBR.TextLength))
+                    Dim Reselect As Boolean = ((TBR.Focused) And (TBR.SelectionLength = TBR.TextLength))
                     ' SCP.Max of 0 means every channel is off. Showing 0 also avoids dividing by
                     ' zero.
                     If SCP.Max = 0 Then
@@ -370,16 +370,16 @@ Partial Public Class Form1
                     Else
                         TBR.Text = (NominalRadio * (Thing / SCP.Max)).ToString("#####0.00")
                     End If
-                    If warning Then TBR.SelectAll()
+                    If Reselect Then TBR.SelectAll()
 
-                    warning = (TBP.Focused) And (TBP.SelectionLength = TBP.TextLength)
+                    Reselect = (TBP.Focused) And (TBP.SelectionLength = TBP.TextLength)
                     If SCP.Max = 0 Then
                         TBP.Text = 0.ToString("#####0.00")
                     Else
                         TBP.Text = (NominalPhoto * (Thing / SCP.Max)).ToString("#####0.00")
                     End If
 
-                    If warning Then TBP.SelectAll()
+                    If Reselect Then TBP.SelectAll()
                 Catch ex As Exception
                 End Try
             End If
@@ -479,10 +479,10 @@ Partial Public Class Form1
             End If
 
             Dim VerbiageType As String = "OUT "
-            Dim WipeType As Integer = 1000
+            Dim ReplyTimeout As Integer = 1000
             If My.Computer.Keyboard.ShiftKeyDown Then
                 VerbiageType = "OUTC "
-                WipeType = 3000
+                ReplyTimeout = 3000
             End If
 
             Select Case TB.Name
@@ -493,21 +493,21 @@ Partial Public Class Form1
                         PreMakeItSo("UNI 2", False, 1, 500)
                         ' InvariantInfo keeps the decimal point as '.' in the command, whatever
                         ' the culture.
-                        MakeItSo(VerbiageType & Val2(TB.Text).ToString(NumberFormatInfo.InvariantInfo), True, False, WipeType, 1)
+                        MakeItSo(VerbiageType & Val2(TB.Text).ToString(NumberFormatInfo.InvariantInfo), True, False, ReplyTimeout, 1)
                     End If
                 Case "TBR"
                     If VerbiageType = "OUTC " And LocalSpecOp.Checked Then
                         OUTC(Val2(TB.Text), 0, False)
                     Else
                         PreMakeItSo("UNI 0", False, 1, 500)
-                        MakeItSo(VerbiageType & CSng(Val2(TB.Text)).ToString(NumberFormatInfo.InvariantInfo), True, False, WipeType, 1)
+                        MakeItSo(VerbiageType & CSng(Val2(TB.Text)).ToString(NumberFormatInfo.InvariantInfo), True, False, ReplyTimeout, 1)
                     End If
                 Case "TBP"
                     If VerbiageType = "OUTC " And LocalSpecOp.Checked Then
                         OUTC(DeAnglofy(Val2(TB.Text)), 1, False)
                     Else
                         PreMakeItSo("UNI 1", False, 1, 500)
-                        MakeItSo(VerbiageType & CSng(DeAnglofy(Val2(TB.Text))).ToString(NumberFormatInfo.InvariantInfo), True, False, WipeType, 1)
+                        MakeItSo(VerbiageType & CSng(DeAnglofy(Val2(TB.Text))).ToString(NumberFormatInfo.InvariantInfo), True, False, ReplyTimeout, 1)
                     End If
                 Case "TBCCT"
                     Dim xy() As Double = CCTtoxy(Val2(TB.Text))
@@ -596,8 +596,7 @@ Partial Public Class Form1
                     End If
                 Case "TBTargR"
                     ' A zero reference value would make the ratio below divide by zero.
-                    Dim TC As Boolean = (TBTargR_V = 0)
-                    If TC Or Val2(TB.Text) <= 0 Then
+                    If TBTargR_V = 0 Or Val2(TB.Text) <= 0 Then
                         TB.Text = TextBoxStore
                         TB.SelectAll()
                         TBI.Text = ""
@@ -615,8 +614,7 @@ Partial Public Class Form1
 
 
                 Case "TBTargP"
-                    Dim TC As Boolean = (TBTargP_V = 0)
-                    If TC Or Val2(TB.Text) <= 0 Then
+                    If TBTargP_V = 0 Or Val2(TB.Text) <= 0 Then
                         TB.Text = TextBoxStore
                         TB.SelectAll()
                         TBI.Text = ""

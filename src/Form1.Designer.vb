@@ -2108,7 +2108,7 @@ Partial Class Form1
         Me.NUDEndWL.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
         Me.NUDEndWL.ForeColor = System.Drawing.Color.DarkBlue
         Me.NUDEndWL.Location = New System.Drawing.Point(163, 261)
-        Me.NUDEndWL.Maximum = New Decimal(New Integer() {ITS_A_WHITE_LED, 0, 0, 0})
+        Me.NUDEndWL.Maximum = New Decimal(New Integer() {2000, 0, 0, 0})
         Me.NUDEndWL.Minimum = New Decimal(New Integer() {360, 0, 0, 0})
         Me.NUDEndWL.Name = "NUDEndWL"
         Me.NUDEndWL.Size = New System.Drawing.Size(59, 29)
@@ -2567,7 +2567,7 @@ Partial Class Form1
         Me.NUDPlotStartWL.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
         Me.NUDPlotStartWL.ForeColor = System.Drawing.Color.DarkBlue
         Me.NUDPlotStartWL.Location = New System.Drawing.Point(295, 550)
-        Me.NUDPlotStartWL.Maximum = New Decimal(New Integer() {ITS_A_WHITE_LED, 0, 0, 0})
+        Me.NUDPlotStartWL.Maximum = New Decimal(New Integer() {2000, 0, 0, 0})
         Me.NUDPlotStartWL.Minimum = New Decimal(New Integer() {200, 0, 0, 0})
         Me.NUDPlotStartWL.Name = "NUDPlotStartWL"
         Me.NUDPlotStartWL.Size = New System.Drawing.Size(57, 29)
@@ -2580,7 +2580,7 @@ Partial Class Form1
         Me.NUDPlotEndWL.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
         Me.NUDPlotEndWL.ForeColor = System.Drawing.Color.DarkBlue
         Me.NUDPlotEndWL.Location = New System.Drawing.Point(789, 550)
-        Me.NUDPlotEndWL.Maximum = New Decimal(New Integer() {ITS_A_WHITE_LED, 0, 0, 0})
+        Me.NUDPlotEndWL.Maximum = New Decimal(New Integer() {2000, 0, 0, 0})
         Me.NUDPlotEndWL.Minimum = New Decimal(New Integer() {200, 0, 0, 0})
         Me.NUDPlotEndWL.Name = "NUDPlotEndWL"
         Me.NUDPlotEndWL.Size = New System.Drawing.Size(61, 29)

@@ -56,12 +56,11 @@ Partial Public Class Form1
     Dim NumUN As Integer                        'Num Units that are plugged in
 
     ''' <summary>
-    ''' ReDim Preserve can only resize the last dimension, so PHY_CHAN is the only axis here that
-    ''' can grow while keeping its data. A change in unit or level count needs a plain ReDim, which
-    ''' clears the array. The same holds for CHXYZ, CCL, TriStim and the other multi-dimensional
-    ''' arrays.
+    ''' ReDim Preserve can only resize the last dimension, and the channel is the first, so a
+    ''' change in channel or level count needs a plain ReDim, which clears the array. The same
+    ''' holds for CHXYZ, CCL, TriStim and the other multi-dimensional arrays.
     ''' </summary>
-    Dim sdata(,,) As Double                     'The collection of all the data, as it arrives - UN, LVL, PHY_CHAN - scaled counts
+    Dim sdata(,,) As Double                     'The collection of all the data, as it arrives - channel, level, wavelength - scaled counts
     Dim CHXYZ(,,) As Double                     'Tristim values for each individual output channel - Unit, chan, X, Y, Z
     Dim Spectrum() As Double
 
@@ -265,7 +264,7 @@ Partial Public Class Form1
         Next
         For i As Integer = 0 To 9
             For j As Integer = 0 To 9
-                RadToIrradTable2(i, j) = Math.PI * RadToIrradIris(i) ^ 2 / (RadToIrradIris(i) ^ 2 + CDbl(RadToIrradDist(j)) ^ 2)
+                RadToIrradTable2(i, j) = Math.PI * RadToIrradIris(i) ^ 2 / (RadToIrradIris(i) ^ 2 + RadToIrradDist(j) ^ 2)
             Next
         Next
         For i As Integer = 0 To 9

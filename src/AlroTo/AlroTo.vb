@@ -347,8 +347,7 @@ Public Class AlroTo
         If pressedPart = HitPart.Thumb Then
             Dim Room As Integer = TrackLength - ThumbLength
             If Room > 0 Then
-                Dim V As Double = (Along(e.Location) - dragOffset - ArrowLength) / Room * _maximum
-                UserSet(CInt(V), ScrollEventType.ThumbTrack)
+                UserSet(CInt((Along(e.Location) - dragOffset - ArrowLength) / Room * _maximum), ScrollEventType.ThumbTrack)
             End If
         End If
         UpdateStates(e.Location)
