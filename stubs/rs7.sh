@@ -1,5 +1,5 @@
 #!/bin/sh
-# rs7.sh -- runs the program against the RS-7 stand-in (issue 8).
+# rs7.sh -- runs the program against the RS-7 stand-in.
 # Builds the stand-in (stubs/RS7) and the pty shim (stubs/ptyshim), creates the serial port with
 # socat (PTY,link=PORT,raw,echo=0 EXEC:mono RS7.exe), then builds the program and starts it under
 # Mono with the shim preloaded, in the current folder, and stops socat when the program exits.

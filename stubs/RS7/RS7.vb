@@ -1,5 +1,5 @@
 ' RS7.vb -- stand-in for the RS-7 spectral LED light source, used to run and test the client
-' without the hardware (issue 8).
+' without the hardware.
 ' A console program: it reads commands on standard input, each ended by CR (LF and CRLF are taken
 ' too), echoes each command line and writes the reply lines, all ended by CRLF, on standard output,
 ' flushing after every reply. ../rs7.sh puts it behind a serial port with socat.
